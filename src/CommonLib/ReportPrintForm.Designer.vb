@@ -1,0 +1,66 @@
+Namespace CommonLib
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class ReportPrintForm
+    Inherits DrararenLib.DrararenForm
+
+    'Form 重写 Dispose，以清理组件列表。
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Windows 窗体设计器所必需的
+    Private components As System.ComponentModel.IContainer
+
+    '注意: 以下过程是 Windows 窗体设计器所必需的
+    '可以使用 Windows 窗体设计器修改它。  
+    '不要使用代码编辑器修改它。
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.pnl_MainTop.SuspendLayout()
+        Me.pnl_MainBottom.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'pnl_MainTop
+        '
+        Me.pnl_MainTop.Size = New System.Drawing.Size(835, 7)
+        '
+        'pnl_MainTopMiddle
+        '
+        Me.pnl_MainTopMiddle.Size = New System.Drawing.Size(819, 7)
+        '
+        'pnl_MainTopRight
+        '
+        Me.pnl_MainTopRight.Location = New System.Drawing.Point(827, 0)
+        '
+        'pnl_MainBottom
+        '
+        Me.pnl_MainBottom.Location = New System.Drawing.Point(7, 675)
+        Me.pnl_MainBottom.Size = New System.Drawing.Size(835, 8)
+        '
+        'pnl_MainBottomRight
+        '
+        Me.pnl_MainBottomRight.Location = New System.Drawing.Point(827, 0)
+        '
+        'pnl_MainBottomMiddle
+        '
+        Me.pnl_MainBottomMiddle.Size = New System.Drawing.Size(827, 8)
+        '
+        'ReportPrintForm
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(849, 689)
+        Me.Name = "ReportPrintForm"
+        Me.Text = "ReportPrint"
+        Me.pnl_MainTop.ResumeLayout(False)
+        Me.pnl_MainBottom.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
+End Namespace

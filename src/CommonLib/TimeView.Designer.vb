@@ -1,0 +1,50 @@
+Namespace CommonLib
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class TimeView
+    Inherits System.Windows.Forms.UserControl
+
+    'UserControl 重写 Dispose，以清理组件列表。
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Windows 窗体设计器所必需的
+    Private components As System.ComponentModel.IContainer
+
+    '注意: 以下过程是 Windows 窗体设计器所必需的
+    '可以使用 Windows 窗体设计器修改它。  
+    '不要使用代码编辑器修改它。
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.PicTimeView = New System.Windows.Forms.PictureBox()
+        CType(Me.PicTimeView, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'PicTimeView
+        '
+        Me.PicTimeView.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PicTimeView.Location = New System.Drawing.Point(0, 0)
+        Me.PicTimeView.Name = "PicTimeView"
+        Me.PicTimeView.Size = New System.Drawing.Size(90, 17)
+        Me.PicTimeView.TabIndex = 0
+        Me.PicTimeView.TabStop = False
+        '
+        'TimeView
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.Controls.Add(Me.PicTimeView)
+        Me.Name = "TimeView"
+        Me.Size = New System.Drawing.Size(90, 17)
+        CType(Me.PicTimeView, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents PicTimeView As System.Windows.Forms.PictureBox
+
+End Class
+End Namespace

@@ -1,0 +1,11 @@
+namespace Pritatro.Common.Communication.CommonUtil
+{
+    public enum GdgJobRadioState
+    {
+        TransferNotStarted,
+        TransferInProgress, 
+        Transferred, 
+        Completed,
+        Failed,
+    }
+}

@@ -1,0 +1,10 @@
+namespace Pritatro.Common.Communication.CommonUtil
+{
+    public enum GdgResponseStates
+    {
+        PENDING,
+        BEGUN,
+        ENDED,
+        FAILED
+    }
+}
