@@ -5,7 +5,7 @@ Imports CommonLib
 
 Namespace CommonLib
 Public Class DataGridViewContinueInputComboDictEditingControl
-    Inherits ContinueInputComboDict
+    Inherits ComboDictionary
     Implements IDataGridViewEditingControl
 
 

@@ -1,5 +1,5 @@
 Imports System.Security.Permissions
-Imports DrararenLib
+Imports VicoLib
 
 Namespace CommonLib
 ''' <summary>

@@ -1,7 +1,7 @@
 Namespace CommonLib
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class DictionaryForm
-    Inherits DrararenLib.DrararenForm
+    Inherits VicoLib.VicoForm
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -25,7 +25,7 @@ Partial Class DictionaryForm
         Me.lst_Items = New System.Windows.Forms.ListBox()
         Me.tlt_Dictionary = New System.Windows.Forms.ToolTip(Me.components)
         Me.Panel1 = New System.Windows.Forms.Panel()
-        Me.etxt_Input = New DrararenLib.ExtendedTextbox()
+        Me.etxt_Input = New VicoLib.ExtendedTextbox()
         Me.sbtn_OK = New CommonLib.SkinButton()
         Me.sbtn_Cancel = New CommonLib.SkinButton()
         Me.Panel2 = New System.Windows.Forms.Panel()
@@ -112,7 +112,7 @@ Partial Class DictionaryForm
         Me.etxt_Input.DecimalPoint = True
         Me.etxt_Input.Dock = System.Windows.Forms.DockStyle.Left
         Me.etxt_Input.Font = New System.Drawing.Font("SimSun", 10.5!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
-        Me.etxt_Input.KeyStrokes = DrararenLib.ExtendedTextbox.KeystrokeOption.KeystrokeAlphabet
+        Me.etxt_Input.KeyStrokes = VicoLib.ExtendedTextbox.KeystrokeOption.KeystrokeAlphabet
         Me.etxt_Input.Location = New System.Drawing.Point(3, 0)
         Me.etxt_Input.Margin = New System.Windows.Forms.Padding(0, 6, 3, 6)
         Me.etxt_Input.MaxByteLength = 100
@@ -237,6 +237,6 @@ Partial Class DictionaryForm
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents sbtn_PageDown As CommonLib.SkinButton
     Friend WithEvents sbtn_PageUp As CommonLib.SkinButton
-    Friend WithEvents etxt_Input As DrararenLib.ExtendedTextbox
+    Friend WithEvents etxt_Input As VicoLib.ExtendedTextbox
 End Class
 End Namespace

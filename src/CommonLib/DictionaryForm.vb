@@ -127,7 +127,7 @@ Public Class DictionaryForm
         If GetDict(eOuterCodingIndex) Then
             m_ptDictLocation = ptLocation
             ' This limits the input to the configured code length; a missing length gives 0.
-            GlobalFunc.SetDBMaxLenth(etxt_Input, DrararenLib.ExtendedTextbox.KeystrokeOption.KeystrokeAlphabet, m_dictDictionaries(eOuterCodingIndex).nOuterCodeLength.GetValueOrDefault())
+            GlobalFunc.SetDBMaxLenth(etxt_Input, VicoLib.ExtendedTextbox.KeystrokeOption.KeystrokeAlphabet, m_dictDictionaries(eOuterCodingIndex).nOuterCodeLength.GetValueOrDefault())
             m_nCurrentPage = 0
             ShowDialog()
         Else

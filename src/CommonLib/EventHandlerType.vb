@@ -15,11 +15,11 @@ Public Delegate Sub BeforeDropDownHandler(ByVal sender As Object, ByRef bCancel 
 ''' <param name="sender"></param>
 ''' <param name="dictInfo"></param>
 ''' <remarks></remarks>
-Public Delegate Sub DictItemSelectedHandler(ByVal sender As Object, ByVal dictInfo As EMRS.DataModel.LANNEVELItemInfo)
+Public Delegate Sub DictItemSelectedHandler(ByVal sender As Object, ByVal dictInfo As EMRS.DataModel.IHDItemInfo)
 
 Public Delegate Sub DictionaryReadOnlyChangedHandler(ByVal sender As Object, ByVal e As EventArgs)
 
-Public Delegate Sub DrararenDataGridViewComboBoxSelectedIndexChangedHandler(ByVal sender As Object, ByVal e As DrararenDataGridViewComboBoxSelectedIndexChangedEventArgs)
+Public Delegate Sub VicoDataGridViewComboBoxSelectedIndexChangedHandler(ByVal sender As Object, ByVal e As VicoDataGridViewComboBoxSelectedIndexChangedEventArgs)
 
 ''' <summary>
 ''' Takes only the sender, so no failure details reach handlers, and a method with the usual
@@ -29,7 +29,6 @@ Public Delegate Sub LoadDictFailedHandler(ByVal sender As Object)
 
 Public Delegate Sub BeforeDictionaryShowingHandler(ByVal sender As Object, ByVal e As BeforeDictionaryShowingEventArgs)
 Public Delegate Sub BeforeEditingControlShowingHandler(ByVal sender As Object, ByVal e As BeforeEditingControlShowingEventArgs)
-Public Delegate Sub BeforeContinueInputDictionaryShowingHandler(ByVal sender As Object, ByVal e As BeforeContinueInputDictionaryShowingEventArgs)
 Public Delegate Sub DictionaryTextChangedHandler(ByVal sender As Object, ByVal e As EventArgs)
 
 Public Delegate Sub PointMouseEnterEventHandler(ByVal sender As Object, ByVal e As PointMouseEnterEventArgs)

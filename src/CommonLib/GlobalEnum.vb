@@ -52,6 +52,14 @@ Public Module GlobalEnum
 
 
     ''' <summary>
+    ''' 按钮类型 (ToolButton's look: a general button or a clinic button)
+    ''' </summary>
+    Public Enum Enum_ButtonType
+        General = 1
+        Clinic = 2
+    End Enum
+
+    ''' <summary>
     ''' 按钮显示状态
     ''' </summary>
     ''' <remarks>实现选项效果</remarks>

@@ -590,6 +590,7 @@ Public Module GlobalFunc
         hWaitQueueInfoQry.dtVisitDateTo = stVisitInfo.struOUTPVisitInfo.dtVisitDate.Date.AddDays(1)
         hWaitQueueInfoQry.nVisitNO = stVisitInfo.struOUTPVisitInfo.nVisitNO
         Try
+            IHDObject.clsWaitQueueAdmin.SearchWaitQueueInfoList(hWaitQueueInfoQry, hWaitQueueInfoList)
         Catch e As CIHDWSException
             Return False
         End Try
@@ -1437,6 +1438,33 @@ Public Module GlobalFunc
             UpdateRemindInfo(oIHDActInfoUpdateList, strError, bInsertOrderRemind)
         End If
     End Sub
+
+    ''' <summary>
+    ''' Writes the acts, shortened by FormatActData, to the act index (a stored act with the same
+    ''' code, object and indexes is replaced), and with bInsertOrderRemind also the EMR reminder of
+    ''' each act (GetEMRRemind, with the act's sub class code as EMR type). ActUpdated then tells the
+    ''' listeners. A service error is returned in strError, and nothing is raised.
+    ''' </summary>
+    Private Sub UpdateRemindInfo(ByVal oIHDActInfoUpdateList As IHDActIndexInfoList, ByRef strError As String, ByVal bInsertOrderRemind As Boolean)
+        Dim clsActList As IHDActIndexInfoList = FormatActData(oIHDActInfoUpdateList)
+        Try
+            IHDObject.clsActIndex.UpdateActIndexList(clsActList)
+            If bInsertOrderRemind Then
+                Dim clsRemindList As New IHDRemindList
+                For Each oActInfo As IHDActIndexInfo In clsActList
+                    Dim clsRemind As New IHDRemind
+                    GetEMRRemind(oActInfo.strActSubClassCode, oActInfo.strActKeyWord, oActInfo, False, clsRemind)
+                    clsRemindList.Add(clsRemind)
+                Next
+                IHDObject.clsActRemind.UpdateRemindList(clsRemindList)
+            End If
+        Catch ex As CIHDWSException
+            strError = GetIHDWSExceptionString(ex)
+            Return
+        End Try
+        RaiseEvent ActUpdated(clsActList)
+    End Sub
+
     ' 不包括电子病历的集成视图活动单元的格式处理
     Public Function FormatActData(ByRef clsActInfoList As IHDActIndexInfoList) As IHDActIndexInfoList
         Dim clsReturnValue As New IHDActIndexInfoList

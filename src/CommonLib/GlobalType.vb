@@ -1584,6 +1584,13 @@ Public Module GlobalType
         End Function
     End Structure
     ''' <summary>
+    ''' 业务日志类型：the business-log type numbers of GlobalEnum.Enum_Business_Type under the names
+    ''' the business log shows.
+    ''' </summary>
+    Public Enum IHDEnumBusinessTypes
+        历史处方查询_2 = GlobalEnum.Enum_Business_Type.ClinicOrders_OutpPrescs_Query
+    End Enum
+    ''' <summary>
     ''' Wraps the back-end business log so that at most one business record is open at a time in the
     ''' process.
     ''' </summary>

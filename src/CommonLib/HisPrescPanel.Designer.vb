@@ -28,7 +28,7 @@ Partial Class HisPrescPanel
         Me.Label1 = New System.Windows.Forms.Label()
         Me.m_sbtnReturn = New CommonLib.SkinButton()
         Me.m_PanelHisOrdersList = New System.Windows.Forms.Panel()
-        Me.m_dgViewHisOrders = New CommonLib.DrararenDataGridView()
+        Me.m_dgViewHisOrders = New CommonLib.VicoDataGridView()
         Me.m_PanelHistroyOrders = New System.Windows.Forms.Panel()
         Me.OrderTime = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.ItemClass = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -293,7 +293,7 @@ Partial Class HisPrescPanel
     End Sub
     Friend WithEvents m_PanelHistroyOrdersButton As System.Windows.Forms.Panel
     Friend WithEvents m_PanelHisOrdersList As System.Windows.Forms.Panel
-    Friend WithEvents m_dgViewHisOrders As DrararenDataGridView
+    Friend WithEvents m_dgViewHisOrders As VicoDataGridView
     Friend WithEvents m_PanelHistroyOrders As System.Windows.Forms.Panel
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents m_sbtnReturn As SkinButton

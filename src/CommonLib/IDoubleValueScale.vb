@@ -5,6 +5,6 @@ Namespace CommonLib
 Interface IDoubleValueScale
     Property MaximumNum() As Double
     Property MinimumNum() As Double
-    Property KeyStrokes() As DrararenLib.ExtendedTextbox.KeystrokeOption
+    Property KeyStrokes() As VicoLib.ExtendedTextbox.KeystrokeOption
 End Interface
 End Namespace

@@ -276,7 +276,7 @@ Public Class InfoControl
 
             Return 6692
         Catch ex As CIHDWSException
-            GlobalFunc.ZaldaRenMsgBox(Me.m_frmParent, "查询在院病人基本信息失败！", GlobalFunc.GetIHDWSExceptionString(ex), MessageBoxButtons.OK, MessageBoxIcon.Information, "集成医疗终端", MessageBoxDefaultButton.Button1)
+            GlobalFunc.MeDNAMsgBox(Me.m_frmParent, "查询在院病人基本信息失败！", GlobalFunc.GetIHDWSExceptionString(ex), MessageBoxButtons.OK, MessageBoxIcon.Information, "集成医疗终端", MessageBoxDefaultButton.Button1)
             Return 6690
         End Try
     End Function
@@ -291,7 +291,7 @@ Public Class InfoControl
             Exit Sub
         End If
         If String.IsNullOrEmpty(Me.m_strWardCode) Then
-            GlobalFunc.ZaldaRenMsgBox(Me.m_frmParent, "请先选择要查询的病房！", Nothing, MessageBoxButtons.OK, MessageBoxIcon.Information, "集成医疗终端", MessageBoxDefaultButton.Button1)
+            GlobalFunc.MeDNAMsgBox(Me.m_frmParent, "请先选择要查询的病房！", Nothing, MessageBoxButtons.OK, MessageBoxIcon.Information, "集成医疗终端", MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
 
@@ -334,11 +334,11 @@ Public Class InfoControl
             If nResult = 6691 Then
                 Me.ClearInPInfo()
                 InfoControl.LockWindowUpdate(0)
-                GlobalFunc.ZaldaRenMsgBox(Me.m_frmParent, "输入的床号不存在，请重新输入！", Nothing, MessageBoxButtons.OK, MessageBoxIcon.Information, "集成医疗终端", MessageBoxDefaultButton.Button1)
+                GlobalFunc.MeDNAMsgBox(Me.m_frmParent, "输入的床号不存在，请重新输入！", Nothing, MessageBoxButtons.OK, MessageBoxIcon.Information, "集成医疗终端", MessageBoxDefaultButton.Button1)
             ElseIf nResult = 6692 Then
                 Me.ClearInPInfo()
                 InfoControl.LockWindowUpdate(0)
-                GlobalFunc.ZaldaRenMsgBox(Me.m_frmParent, "该床为空床，请重新输入！", Nothing, MessageBoxButtons.OK, MessageBoxIcon.Information, "集成医疗终端", MessageBoxDefaultButton.Button1)
+                GlobalFunc.MeDNAMsgBox(Me.m_frmParent, "该床为空床，请重新输入！", Nothing, MessageBoxButtons.OK, MessageBoxIcon.Information, "集成医疗终端", MessageBoxDefaultButton.Button1)
             ElseIf nResult = 0 Then
                 Me.lblInPPatID.Text = stPatientInfo.strPatientID
                 Me.lblInPName.Text = stPatientInfo.strName
@@ -378,7 +378,7 @@ Public Class InfoControl
             Try
                 GlobalType.IHDObject.clsDictAdmin.SearchDeptList(deptInfoQry, clsListWardInfo)
             Catch ex As CIHDWSException
-                GlobalFunc.ZaldaRenMsgBox(Me.m_frmParent, "获取病房列表失败！", GlobalFunc.GetIHDWSExceptionString(ex), MessageBoxButtons.OK, MessageBoxIcon.Information, "集成医疗终端", MessageBoxDefaultButton.Button1)
+                GlobalFunc.MeDNAMsgBox(Me.m_frmParent, "获取病房列表失败！", GlobalFunc.GetIHDWSExceptionString(ex), MessageBoxButtons.OK, MessageBoxIcon.Information, "集成医疗终端", MessageBoxDefaultButton.Button1)
                 Return
             End Try
         End If

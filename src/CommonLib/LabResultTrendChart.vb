@@ -349,6 +349,66 @@ Public Class LabResultTrendChart
         Next
     End Sub
 
+    ''' <summary>
+    ''' Draws the trend of m_lstTrend. One record sits where ChangeListToPoints puts it, with the
+    ''' limit lines it works out. With more, a scale of TRENDTRANSVERSEITEMS rows runs from one step
+    ''' below the lowest record to one above the highest (a label's top is 6 px above its line, as
+    ''' GetYAxisAccordingToScale expects), the records are spread evenly from left to right, and
+    ''' their heights and the limit lines come from the scale. Every record on the scale gets a red
+    ''' point with its date and value as hint, and the line joins them.
+    ''' </summary>
+    Private Sub PictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        Dim g As Graphics = e.Graphics
+        Dim nWidth As Integer = PictureBox1.Size.Width
+        Dim nHeight As Integer = PictureBox1.Size.Height
+        Dim nDateWidth As Integer = ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_DATEWIDTH
+        m_lstRedPoint.Clear()
+        m_lstVerticalScale.Clear()
+        ChangeListToPoints()
+        If m_TrendPoints Is Nothing Then Exit Sub
+
+        If m_lstTrend.Count > 1 Then
+            Dim nItems As Integer = ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_TRENDTRANSVERSEITEMS
+            Dim dStep As Double = If(m_dDistance > 0, m_dDistance / (nItems - 3), Math.Max(Math.Abs(m_dMaxRecord), 1))
+            For i As Integer = 0 To nItems - 1
+                Dim vs As VerticalScale
+                vs.dRecord = m_dMinRecord + dStep * (i - 1)
+                vs.ptPosition = New Point(0, CInt(nHeight * 0.05 + nHeight * 0.85 * (nItems - 1 - i) / (nItems - 1)) - 6)
+                m_lstVerticalScale.Add(vs)
+                g.DrawLine(Pens.Gainsboro, nDateWidth, vs.ptPosition.Y + 6, nWidth, vs.ptPosition.Y + 6)
+                g.DrawString(vs.dRecord.ToString("0.###"), Me.Font, Brushes.Gray, 0, vs.ptPosition.Y)
+            Next
+            For i As Integer = 0 To m_lstTrend.Count - 1
+                m_TrendPoints(i).X = nDateWidth + CInt((nWidth - 2 * nDateWidth) * i / (m_lstTrend.Count - 1))
+                m_TrendPoints(i).Y = GetYAxisAccordingToScale(m_lstTrend(i).dReord)
+            Next
+            m_nLowerLimitY = If(m_dLowerLimit.HasValue, GetYAxisAccordingToScale(m_dLowerLimit.Value), ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_OUTOFRANGE)
+            m_nUpperLimitY = If(m_dUpperLimit.HasValue, GetYAxisAccordingToScale(m_dUpperLimit.Value), ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_OUTOFRANGE)
+        End If
+
+        Using penLimit As New Pen(Color.Orange) With {.DashStyle = DashStyle.Dash}
+            If m_nLowerLimitY <> ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_OUTOFRANGE Then g.DrawLine(penLimit, nDateWidth, m_nLowerLimitY, nWidth, m_nLowerLimitY)
+            If m_nUpperLimitY <> ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_OUTOFRANGE Then g.DrawLine(penLimit, nDateWidth, m_nUpperLimitY, nWidth, m_nUpperLimitY)
+        End Using
+
+        Dim ptLine() As Point = RemoveOutRangePoints(m_TrendPoints)
+        If ptLine.Length > 1 Then g.DrawLines(Pens.SteelBlue, ptLine)
+        For i As Integer = 0 To m_TrendPoints.Length - 1
+            g.DrawString(m_lstTrend(i).dtRecordDate.ToString("MM-dd"), Me.Font, Brushes.Black, m_TrendPoints(i).X - nDateWidth \ 2, CSng(nHeight * 0.9 + 2))
+            If m_TrendPoints(i).Y = ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_OUTOFRANGE Then Continue For
+            Dim rp As New RedPoint
+            rp.Width = ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_POINTDIAMETER
+            rp.Height = ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_POINTDIAMETER
+            rp.RegionOffset = ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_POINTRADII
+            rp.Location = New PointF(m_TrendPoints(i).X - ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_POINTRADII, m_TrendPoints(i).Y - ZALDAREN_CONST_TEXT_LABRESULTTRENDCHART_POINTRADII)
+            rp.ToolTipText = m_lstTrend(i).dtRecordDate.ToString("yyyy-MM-dd HH:mm") & "  " & m_lstTrend(i).dReord.ToString()
+            rp.ToolTipControl = PictureBox1
+            AddHandler rp.PointMouseEnter, AddressOf ShowHint
+            m_lstRedPoint.Add(rp)
+            rp.Draw(g)
+        Next
+    End Sub
+
     Public Sub New()
         InitializeComponent()
         Me.DoubleBuffered = True

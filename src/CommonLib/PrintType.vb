@@ -1,4 +1,4 @@
-Imports DrararenLib
+Imports VicoLib
 
 Namespace CommonLib
 ''' <summary>

@@ -1,7 +1,7 @@
 Namespace CommonLib
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ReportPrintForm
-    Inherits DrararenLib.DrararenForm
+    Inherits VicoLib.VicoForm
 
     'Form 重写 Dispose，以清理组件列表。
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -1,4 +1,4 @@
-Imports DrararenLib
+Imports VicoLib
 Imports System.Windows.Forms
 
 Namespace CommonLib
@@ -7,7 +7,7 @@ Namespace CommonLib
 ''' </summary>
 ''' <remarks></remarks>
 Public Class ReportPrintForm
-    Inherits DrararenForm
+    Inherits VicoForm
 
     Private m_oXMLReportOCX As AxMedXML2Lib.AxMedXML2
 
