@@ -1,0 +1,67 @@
+' Test helpers: a fresh server store for each test, and forms shown under Xvfb whose drawing is
+' read back from the screen.
+Imports IHDWSAccess
+
+Public Module Fixture
+    ''' <summary>An empty server store in a file of its own; message boxes are answered, not shown.</summary>
+    Public Function FreshStore() As CIHDStoreData
+        VicoLib.VicoMessageBox.bShowMessageBox = False
+        CIHDStore.Load(Path.Combine(Path.GetTempPath(), "ihdstore-" & Guid.NewGuid().ToString("N") & ".xml"))
+        Return CIHDStore.Data
+    End Function
+
+    Public Function TempDir() As String
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "commonlib-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(strDir)
+        Return strDir
+    End Function
+
+    Public Function Host(ctl As Control, Optional size As Size = Nothing) As Form
+        Dim f As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0), .ClientSize = If(size.IsEmpty, New Size(ctl.Width + 20, ctl.Height + 20), size)}
+        f.Controls.Add(ctl)
+        f.Show()
+        Pump()
+        Return f
+    End Function
+
+    Public Sub Pump()
+        For i = 1 To 5
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Next
+    End Sub
+
+    Public Function Snap(ctl As Control) As Bitmap
+        ctl.Refresh()
+        Pump()
+        Dim bmp As New Bitmap(ctl.Width, ctl.Height)
+        Using g = Graphics.FromImage(bmp)
+            g.CopyFromScreen(ctl.PointToScreen(Point.Empty), Point.Empty, ctl.Size)
+        End Using
+        Return bmp
+    End Function
+
+    ''' <summary>Reads a private or friend member of the library's objects.</summary>
+    Public Function Field(obj As Object, name As String) As Object
+        Dim t As Type = obj.GetType()
+        Do While t IsNot Nothing
+            Dim f = t.GetField(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
+            If f IsNot Nothing Then Return f.GetValue(obj)
+            Dim p = t.GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
+            If p IsNot Nothing Then Return p.GetValue(obj, Nothing)
+            t = t.BaseType
+        Loop
+        Throw New MissingMemberException(obj.GetType().Name, name)
+    End Function
+
+    ''' <summary>Calls a private or friend method of the library's objects.</summary>
+    Public Function Invoke(obj As Object, name As String, ParamArray args As Object()) As Object
+        Dim t As Type = obj.GetType()
+        Do While t IsNot Nothing
+            Dim m = t.GetMethods(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.DeclaredOnly).FirstOrDefault(Function(x) x.Name = name AndAlso x.GetParameters().Length = args.Length)
+            If m IsNot Nothing Then Return m.Invoke(obj, args)
+            t = t.BaseType
+        Loop
+        Throw New MissingMethodException(obj.GetType().Name, name)
+    End Function
+End Module
