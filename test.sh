@@ -7,4 +7,4 @@ dotnet build example/Example.vbproj -nologo -v q -clp:ErrorsOnly
 # The host these jobs were written for is a Chinese Windows: GBK is its default encoding.
 export MONO_IOMAP=all LC_ALL=zh_CN.GBK
 cd tests/bin/Debug/net48
-xvfb-run -a mono xunit.console.exe CommonLib.Tests.dll -parallel none "$@"
+xvfb-run -a mono xunit.console.exe CommonLib.Tests.dll -parallel none -noshadow "$@"

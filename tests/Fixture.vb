@@ -41,6 +41,28 @@ Public Module Fixture
         Return bmp
     End Function
 
+    ''' <summary>
+    ''' Runs an action that shows modal dialogs, closing each dialog shortly after it opens with
+    ''' its cancel result (or the result it is given); returns the titles of the dialogs closed.
+    ''' </summary>
+    Public Function AnswerDialogs(action As Action, Optional answer As Func(Of Form, Boolean) = Nothing) As List(Of String)
+        Dim before As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Dim closed As New List(Of String)
+        Using t As New Timer With {.Interval = 150}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If Not before.Contains(f) AndAlso f.Modal Then
+                                           closed.Add(f.Text)
+                                           If answer Is Nothing OrElse Not answer(f) Then f.Close()
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            action()
+        End Using
+        Return closed
+    End Function
+
     ''' <summary>Reads a private or friend member of the library's objects.</summary>
     Public Function Field(obj As Object, name As String) As Object
         Dim t As Type = obj.GetType()

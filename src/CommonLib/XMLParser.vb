@@ -314,7 +314,7 @@ Public Class XMLParser
             ' A node without attributes, such as a text node, leaves this as Nothing, and the call
             ' returns False.
             xmlAttrVec = xmlnode.Attributes
-            xmlAttrVec.Remove(xmlAttrVec.Item(strAttribName))
+            xmlAttrVec.Remove(xmlAttrVec.ItemOf(strAttribName))
         Catch ex As System.Exception
             Return False
         End Try
