@@ -1079,6 +1079,9 @@ Public Class PrintTable
             ' Text is measured with the printer's metrics in every pass, including the counting
             ' pass, which has no page graphics.
             m_gGraphics = m_pdPrintDocument.PrinterSettings.CreateMeasurementGraphics '设置用于计算所打印内容的宽度和高度的图形
+        Catch ex As NotImplementedException
+            ' Mono has no printer measurement graphics: a 100 dpi bitmap's graphics measure in the same 1/100 inch.
+            Dim bmpMeasure As New Bitmap(1, 1) : bmpMeasure.SetResolution(100, 100) : m_gGraphics = Graphics.FromImage(bmpMeasure)
         Catch ex As Exception
             Throw New PrintException("打印失败，请检查打印机！") '连接主机和打印机的线路没有接好
         End Try
