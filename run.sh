@@ -3,7 +3,8 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 dotnet build example/Example.vbproj -nologo -v q -clp:ErrorsOnly
-export MONO_IOMAP=all
+# The host these jobs were written for is a Chinese Windows: GBK is its default encoding, SimSun its font.
+export MONO_IOMAP=all LC_ALL=zh_CN.GBK FONTCONFIG_FILE="$PWD/fonts.conf"
 cd example/bin/Debug/net48
 if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a mono CommonLibExample.exe "$@"; fi
 exec mono CommonLibExample.exe "$@"
