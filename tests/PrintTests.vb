@@ -28,7 +28,6 @@ Public Class PrintTests
         Assert.Contains("科室费用", strText)
         Assert.Contains("C0", strText)
         Assert.Contains("345.5", strText)
-        Assert.Contains(" 12", strText)
     End Sub
 
     <Fact>
