@@ -56,9 +56,11 @@ Public Module PrintFixture
         doc.strXMLPath = Template(strTitle, nColumns)
         Dim failure As Exception = Nothing
         AddHandler doc.ExceptionEvent, Sub(ex) failure = ex
-        Dim strText As String = PrintedText(AddressOf doc.Print)
-        If failure IsNot Nothing Then Throw New Exception("print failed", failure)
-        Return strText
+        Return PrintedText(Sub()
+                               doc.Print()
+                               If failure IsNot Nothing Then Throw New Exception("print failed", failure)
+                           End Sub)
+
     End Function
 
     ''' <summary>A row for a table with the text "C0", "C1"... in its columns.</summary>

@@ -95,7 +95,69 @@ Public Class PrintTests
     End Sub
 
     <Fact>
+    Public Sub PrintOrderBookPrintsItsRows()
+        Dim doc As New PrintOrderBook
+        Row(doc.dtDataSource)
+        Dim strText As String = PrintedText(doc, "医嘱本")
+        Assert.Contains("医嘱本", strText)
+        Assert.Contains("C2", strText)
+    End Sub
+
+    <Fact>
+    Public Sub PrintExecuteSheetPrintsEachSheet()
+        FreshStore()
+        Dim doc As New PrintExecuteSheet
+        Dim sheet As New ExecuteSheetDataTable
+        Row(sheet)
+        doc.dtListDataSource.Add(sheet)
+        Dim strText As String = PrintedText(doc, "执行单")
+        Assert.Contains("执行单", strText)
+        Assert.Contains("C2", strText)
+    End Sub
+
+    <Fact>
+    Public Sub PrintRecordSheetPrintsTheOrdersAndRecordsWhereEachLanded()
+        Dim doc As New PrintRecordSheet
+        ' Column 6 holds continue-print text; a row with none is an order line.
+        Row(doc.dtDataSource)(6) = ""
+        doc.htStaticContent("Type") = "临时"
+        doc.strXMLPath = Template("长期医嘱单")
+        Dim dtRecord As OrderRecordDataTable = doc.dtDataSource
+        Dim strText As String = PrintedText(Sub() doc.Print(dtRecord))
+        Assert.Contains("长期医嘱单", strText)
+        Assert.Contains("C7", strText)
+        Assert.Contains("C9", strText)
+
+    End Sub
+
+    <Fact>
+    Public Sub PrintFlowFlatisticPrintsTheWardCounts()
+        Dim doc As New PrintFlowFlatistic With {.strBRS = "42", .strBW = "3", .strBZ = "1", .strYYS = "40", .strZJS = "2", .strXR = "1", .strZR = "1",
+            .strJSS = "0", .strCY = "0", .strZY = "0", .strZK = "0", .strSW = "0", .strKCS = "5", .strNANC = "2", .strNVC = "3", .strBX = "0"}
+
+        doc.clsListSeriousPatientAdd.Add(New PatientCondition With {.strPatientId = "P100", .strPatientName = "王五"})
+        Dim strText As String = PrintedText(doc, "病区日报", 8)
+        Assert.Contains("病区日报", strText)
+        Assert.Contains("病人数", strText)
+        Assert.Contains("P100", strText)
+    End Sub
+
+    <Fact>
+    Public Sub PrintPatMealPrintsTheGridRows()
+        Dim grid As New VicoDataGridView
+        For i = 0 To 3
+            grid.Columns.Add("c" & i, "c" & i)
+        Next
+        grid.Rows.Add("1床", "赵六", "流食", "少盐")
+        Dim doc As New PrintPatMeal With {.dgvPatMeal = grid, .strWardName = "一病区"}
+        Dim strText As String = PrintedText(doc, "病人膳食", 4)
+        Assert.Contains("病人膳食", strText)
+        Assert.Contains("流食", strText)
+    End Sub
+
+    <Fact>
     Public Sub PrintRemindPrintsItsRows()
+
         Dim doc As New PrintRemind With {.nRemindCount = 1, .strCreator = "赵医生"}
         Row(doc.dtDataSource)
         Dim strText As String = PrintedText(doc, "提醒列表")
