@@ -11,12 +11,13 @@ Public Module PrintFixture
     End Property
 
     ''' <summary>A style template with a title, one column head and nColumns column styles: the first takes 0.4 of the width, the others share the rest.</summary>
-    Public Function Template(strTitle As String, Optional nColumns As Integer = 25, Optional nRowsPerPage As Integer = 30, Optional strExtra As String = "") As String
+    Public Function Template(strTitle As String, Optional nColumns As Integer = 25, Optional nRowsPerPage As Integer = 30, Optional strExtra As String = "",
+                             Optional strMargins As String = "<Margins Left=""1.5"" Right=""1.5"" Top=""1.5"" Bottom=""1.5""/>") As String
         Dim strFile As String = Path.Combine(TempDir(), "style.xml")
         Dim strWidth As String = (0.6 / Math.Max(1, nColumns - 1)).ToString("0.####", Globalization.CultureInfo.InvariantCulture)
         File.WriteAllText(strFile,
             "<Print><PrintSetting Papersize=""A4"" Landscape=""False"" Copies=""1""/>" &
-            "<Margins Left=""1.5"" Right=""1.5"" Top=""1.5"" Bottom=""1.5""/>" &
+            strMargins &
             "<Title Alignment=""Center"" Top=""0"" Font=""宋体"" Size=""16"" Style=""Bold"">" & strTitle & "</Title>" & strExtra &
             "<ColumnHeads Font=""宋体"" Size=""9"" Style=""Regular"" StartPosition=""2"" Height=""0.8""><Column Width=""1"" Alignment=""Center"">明细</Column></ColumnHeads>" &
             "<PageSetting RowsPerPage=""" & nRowsPerPage & """ Font=""宋体"" Size=""9"" Style=""Regular"">" &

@@ -194,8 +194,9 @@ Public Class PrintPreviewForm
     Private Sub PrintDocument(ByVal strPrinter As String, Optional ByVal nPrintType As Integer = 0)
         Me.m_bFinishPrint = False
         Try
-            ' Each print job goes to strDefaultPrinter, whatever printer the document carried.
-            Me.printPreviewControl.Document.PrinterSettings.PrinterName = strPrinter
+            ' Each print job goes to strDefaultPrinter, whatever printer the document carried. Nothing
+            ' means the system's default printer, as in .NET; Mono would take it as no printer.
+            Me.printPreviewControl.Document.PrinterSettings.PrinterName = If(strPrinter, New Printing.PrinterSettings().PrinterName)
             Select Case nPrintType
                 Case 1
                     Me.printPreviewControl.Document.PrinterSettings.PrintRange = Printing.PrintRange.SomePages
@@ -210,6 +211,8 @@ Public Class PrintPreviewForm
                 Case Else
                     Me.printPreviewControl.Document.PrinterSettings.PrintRange = Printing.PrintRange.AllPages
             End Select
+            ' Mono's preview leaves its PreviewPrintController on the document: print for real again.
+            If Me.printPreviewControl.Document.PrintController.IsPreview Then Me.printPreviewControl.Document.PrintController = New StandardPrintController()
             Me.printPreviewControl.Document.Print()
             ' Resets to all pages so that a later print, or a Print call made elsewhere, is not
             ' still limited to the last range.

@@ -1132,7 +1132,7 @@ Public Class PrintTable
         m_nPrintPageNumber = m_nStartPageNumber
         m_nPrintPageIndex = 0
         m_bCrossPage = False
-        ' m_bPrintPage is set back to True only here.
+        ' InitPageSettings also sets m_bPrintPage back to True for each page.
         m_bPrintPage = True
         m_ppdPreviewDialog.Width = Screen.PrimaryScreen.Bounds.Width
         m_ppdPreviewDialog.Height = Screen.PrimaryScreen.Bounds.Height
@@ -1143,6 +1143,8 @@ Public Class PrintTable
     Protected Overridable Sub InitPageSettings()
         '初始化行号
         nPrintedRowNumber = 0
+        ' Every page is drawn unless PrintPage then finds it outside the page range.
+        m_bPrintPage = True
 
         '3.设置打印起始位置
         If m_bChangeMarge.HasValue Then

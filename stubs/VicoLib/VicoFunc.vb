@@ -30,6 +30,8 @@ Namespace VicoLib
                 If dlg.ShowDialog(frmOwner) <> DialogResult.OK OrElse cmb.SelectedItem Is Nothing Then Return
                 ppc.Document.PrinterSettings.PrinterName = CStr(cmb.SelectedItem)
             End Using
+            ' The preview leaves its PreviewPrintController on the document (Mono): print for real.
+            If ppc.Document.PrintController.IsPreview Then ppc.Document.PrintController = New StandardPrintController()
             ppc.Document.Print()
         End Sub
 
