@@ -32,12 +32,19 @@ Namespace AxMedXML2Lib
             End Set
         End Property
 
+        ''' <summary>Whether the report control was created (at EndInit), whether or not its form is shown yet.</summary>
+        Public Shadows ReadOnly Property Created As Boolean
+            Get
+                Return IsHandleCreated AndAlso Not IsDisposed
+            End Get
+        End Property
+
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 
-        ''' <summary>Creates the control once it is set up, as an ActiveX host does.</summary>
+        ''' <summary>Creates the control's window once it is set up, as an ActiveX host does.</summary>
         Public Sub EndInit() Implements ISupportInitialize.EndInit
-            CreateControl()
+            CreateHandle()
         End Sub
 
         ''' <summary>Applies the XSL to the XML; 0 on success, 1 when either can't be loaded or applied.</summary>
@@ -49,7 +56,7 @@ Namespace AxMedXML2Lib
                 xsl.Transform(strXMLAbsolutePath, Nothing, sw)
                 m_lines = ReportLines(sw.ToString())
                 Return 0
-            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is XmlException OrElse TypeOf ex Is XsltException OrElse TypeOf ex Is UnauthorizedAccessException
+            Catch ex As Exception
                 m_lines = {}
                 Return 1
             End Try

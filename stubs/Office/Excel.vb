@@ -30,14 +30,18 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Sheets
-        Inherits List(Of _Worksheet)
+        Private ReadOnly m_lstSheets As New List(Of _Worksheet)
 
         ''' <summary>The sheet at a 1-based index.</summary>
-        Default Public Overloads ReadOnly Property Item(ByVal Index As Object) As Object
+        Default Public ReadOnly Property Item(ByVal Index As Object) As Object
             Get
-                Return MyBase.Item(CInt(Index) - 1)
+                Return m_lstSheets(CInt(Index) - 1)
             End Get
         End Property
+
+        Friend Sub Add(ByVal sheet As _Worksheet)
+            m_lstSheets.Add(sheet)
+        End Sub
     End Class
 
     Public Class _Worksheet
