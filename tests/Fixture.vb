@@ -63,6 +63,17 @@ Public Module Fixture
         Return closed
     End Function
 
+    ''' <summary>Types text into a control as key strokes (WM_CHAR messages), as a user would.</summary>
+    Public Sub TypeText(ctl As Control, strText As String)
+        Dim xplat As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")
+        Dim msgType As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.Msg")
+        Dim send = xplat.GetMethod("SendMessage", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public, Nothing, {GetType(IntPtr), msgType, GetType(IntPtr), GetType(IntPtr)}, Nothing)
+        For Each ch In strText
+            send.Invoke(Nothing, {ctl.Handle, [Enum].ToObject(msgType, &H102), New IntPtr(AscW(ch)), New IntPtr(1)})
+        Next
+        Pump()
+    End Sub
+
     ''' <summary>Reads a private or friend member of the library's objects.</summary>
     Public Function Field(obj As Object, name As String) As Object
         Dim t As Type = obj.GetType()
