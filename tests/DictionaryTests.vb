@@ -62,7 +62,56 @@ Public Class DictionaryTests
     End Sub
 
     <Fact>
+    Public Sub ComboDictionaryLimitsTypedTextToTheCodeLengthThenToItsByteLength()
+        AddDictionary(FreshStore(), IHDEnumOuterCodingIndex.中医治疗, "ZJ|针灸|Z01")
+        Dim cd As New ComboDictionary With {.DictionaryType = IHDEnumOuterCodingIndex.中医治疗, .MaxByteLength = 5}
+        Using f = Host(cd, New Size(300, 100))
+            Dim box As TextBox = Field(cd, "etxt_Input")
+            ' While the popup is open, input stops at the dictionary's code length (6 characters).
+            PressKey(cd, Keys.F9)
+            TypeText(box, "zjabcdef")
+            Assert.Equal("zjabcd", box.Text)
+            ' Closed again, the text is limited by bytes, a Chinese character counting two in GBK.
+            PressKey(cd, Keys.Escape)
+            box.Text = ""
+            TypeText(box, "中文abc")
+            Assert.Equal("中文a", box.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExtendedInputBoxReturnsTypedTextWithASpecialCharacter()
+        Dim grid As New VicoDataGridView
+        grid.Columns.Add(New DataGridViewExtendedTextBoxColumn With {.MaxByteLength = 50})
+        grid.Rows.Add()
+        Dim cell As DataGridViewExtendedTextBoxCell = grid.Rows(0).Cells(0)
+        Using gf = Host(grid, New Size(300, 200)), box As New ExtendedInputBox
+            Dim dr = DialogResult.None
+            AnswerDialogs(Sub() dr = box.ShowInputBox(cell, grid),
+                Function(f)
+                    Dim txt As RichTextBox = Field(f, "txtInput")
+                    TypeText(txt, "T36.5")
+                    CType(Field(f, "sbtn_Special"), Button).PerformClick()
+                    Dim chars As ListBox = Field(f, "m_CharListBox")
+                    Assert.True(chars.Visible)
+                    chars.SelectedItem = "℃"
+                    Invoke(chars, "InsertSelected")
+                    Assert.False(chars.Visible)
+                    CType(Field(f, "sbtn_OK"), Button).PerformClick()
+                    Return True
+                End Function)
+            Assert.Equal(DialogResult.OK, dr)
+            Assert.Equal("T36.5℃", cell.Value)
+            Assert.Equal("T36.5℃", cell.Tag)
+            Assert.True(cell.ReadOnly)
+            ' The stored form marks superscript with ◇ and subscript with ◆.
+            Assert.Equal("x23", box.TransFormatToText("x◇2◆3"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DictionaryFormReturnsTheChosenItemAndTakesLettersOnly()
+
         AddDictionary(FreshStore(), IHDEnumOuterCodingIndex.手术, "AXQC|阑尾切除|S01", "DNQC|胆囊切除|S02")
         Dim dlg As New DictionaryForm
         Dim strTyped As String = Nothing
