@@ -5,7 +5,7 @@ Imports IHDWSAccess
 Namespace CommonLib
 Public Class InfoControl
 
-    Public Shared clsListWardInfo As EMRS.DataModel.IHDDeptInfoList = New EMRS.DataModel.IHDDeptInfoList
+    Public Shared clsListWardInfo As EMRS.DataModel.IHDDeptInfoList
 
     Public Event CurPatChangingEvent(ByVal stPatientInfo As GlobalType.Struct_PatientInfo, ByVal stVisitInfo As GlobalType.Struct_VisitInfo, ByRef bChanged As Boolean)
 

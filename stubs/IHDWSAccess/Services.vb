@@ -73,10 +73,10 @@ Namespace IHDWSAccess
             MyBase.New(clsUserSession)
         End Sub
 
-        ''' <summary>The pathway status of a visit; empty where the visit is on no pathway.</summary>
+        ''' <summary>The pathway status of a visit; left as it was where the visit is on no pathway.</summary>
         Public Sub QueryPatientPathwayStatus(ByVal strPatientID As String, ByVal strVisitID As String, ByRef strStatus As String)
             Dim row As CIHDPathwayStatusRow = Store.PathwayStatuses.FirstOrDefault(Function(r) r.strPatientID = strPatientID AndAlso r.strVisitID = strVisitID)
-            strStatus = If(row Is Nothing, String.Empty, row.strStatus)
+            If row IsNot Nothing Then strStatus = row.strStatus
         End Sub
     End Class
 
