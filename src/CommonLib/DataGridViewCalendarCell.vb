@@ -8,7 +8,7 @@ Namespace CommonLib
 	''' column's placeholder.
 	''' </summary>
 	Public Class DataGridViewCalendarCell
-		Inherits DataGridViewTextBoxCell
+		Inherits DataGridViewCustomEditCell
 #Region "Constructor"
 		Public Sub New()
 			MyBase.New()

@@ -12,7 +12,7 @@ Namespace CommonLib
 ''' grid creates that control from EditType when editing starts.
 ''' </summary>
 Public Class DataGridViewContinueInputCell
-    Inherits DataGridViewTextBoxCell
+    Inherits DataGridViewCustomEditCell
 
     ''' <summary>
     ''' Shared by every cell, so all cells of this type edit with the same control type.

@@ -226,7 +226,7 @@ Namespace CommonLib
     ''' cell carries its own list source and member names.
     ''' </summary>
     Public Class DataGridViewDynamicComboBoxCell
-        Inherits DataGridViewTextBoxCell
+        Inherits DataGridViewCustomEditCell
 
 #Region "class declarations"
         Private m_currentCellObjectValue As Object

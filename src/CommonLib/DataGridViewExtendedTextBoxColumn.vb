@@ -8,7 +8,7 @@ Namespace CommonLib
 ''' EditType returns that type.
 ''' </summary>
 Public Class DataGridViewExtendedTextBoxCell
-    Inherits DataGridViewTextBoxCell
+    Inherits DataGridViewCustomEditCell
     Private Shared defaultEditType As Type = GetType(DataGridViewExtendedTextBoxEditingControl)
     Public Overrides ReadOnly Property EditType() As Type
         Get

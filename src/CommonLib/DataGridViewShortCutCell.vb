@@ -5,7 +5,7 @@ Namespace CommonLib
 ''' When editing starts, the grid creates a DataGridViewShortCutTextBoxEditingControl for this cell.
 ''' </summary>
 Public Class DataGridViewShortCutCell
-    Inherits DataGridViewTextBoxCell
+    Inherits DataGridViewCustomEditCell
     Private Shared defaultEditType As Type = GetType(DataGridViewShortCutTextBoxEditingControl)
     Public Overrides ReadOnly Property EditType() As Type
         Get
