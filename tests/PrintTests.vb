@@ -8,6 +8,13 @@ Public Class PrintTests
         End Sub
     End Class
 
+    ''' <summary>Prints a document and finds its title and a row's text in the PDF.</summary>
+    Private Shared Sub AssertPrinted(doc As PrintTable, strTitle As String, strRow As String)
+        Dim strText As String = PrintedText(doc, strTitle)
+        Assert.Contains(strTitle, strText)
+        Assert.Contains(strRow, strText)
+    End Sub
+
     <Fact>
     Public Sub PrintTablePrintsTitleHeadAndRowsFromTheTemplate()
         Dim tbl As New DataTable
@@ -34,63 +41,49 @@ Public Class PrintTests
     Public Sub PrintPatBalancePrintsItsRows()
         Dim doc As New PrintPatBalance
         Row(doc.dtDataSource)
-        Dim strText As String = PrintedText(doc, "病人余额")
-        Assert.Contains("病人余额", strText)
-        Assert.Contains("C5", strText)
+        AssertPrinted(doc, "病人余额", "C5")
     End Sub
 
     <Fact>
     Public Sub PrintPatRecordQueryPrintsItsRows()
         Dim doc As New PrintPatRecordQuery
         Row(doc.dtDataSource)
-        Dim strText As String = PrintedText(doc, "病历查询")
-        Assert.Contains("病历查询", strText)
-        Assert.Contains("C0", strText)
+        AssertPrinted(doc, "病历查询", "C0")
     End Sub
 
     <Fact>
     Public Sub PrintCancelSubmitMrRecPrintsItsRows()
         Dim doc As New PrintCancelSubmitMrRec
         Row(doc.dtDataSource)
-        Dim strText As String = PrintedText(doc, "撤销提交")
-        Assert.Contains("撤销提交", strText)
-        Assert.Contains("C5", strText)
+        AssertPrinted(doc, "撤销提交", "C5")
     End Sub
 
     <Fact>
     Public Sub PrintOperApplyPrintsItsRows()
         Dim doc As New PrintOperApply With {.strCollectUser = "李护士"}
         Row(doc.dtDataSource)
-        Dim strText As String = PrintedText(doc, "手术申请")
-        Assert.Contains("手术申请", strText)
-        Assert.Contains("C0", strText)
+        AssertPrinted(doc, "手术申请", "C0")
     End Sub
 
     <Fact>
     Public Sub PrintOrderDrugPrintsItsRows()
         Dim doc As New PrintOrderDrug
         Row(doc.dtDataSource)
-        Dim strText As String = PrintedText(doc, "医嘱摆药")
-        Assert.Contains("医嘱摆药", strText)
-        Assert.Contains("C0", strText)
+        AssertPrinted(doc, "医嘱摆药", "C0")
     End Sub
 
     <Fact>
     Public Sub PrintMixedExcuteSheetPrintsItsRows()
         Dim doc As New PrintMixedExcuteSheet
         Row(doc.dtDataSource)
-        Dim strText As String = PrintedText(doc, "配液单")
-        Assert.Contains("配液单", strText)
-        Assert.Contains("C0", strText)
+        AssertPrinted(doc, "配液单", "C0")
     End Sub
 
     <Fact>
     Public Sub PrintLabTestReportPrintsItsRows()
         Dim doc As New PrintLabTestReport With {.strReportTitle = "血常规"}
         Row(doc.dtDataSource)
-        Dim strText As String = PrintedText(doc, "检验报告")
-        Assert.Contains("检验报告", strText)
-        Assert.Contains("C17", strText)
+        AssertPrinted(doc, "检验报告", "C17")
 
     End Sub
 
@@ -98,9 +91,7 @@ Public Class PrintTests
     Public Sub PrintOrderBookPrintsItsRows()
         Dim doc As New PrintOrderBook
         Row(doc.dtDataSource)
-        Dim strText As String = PrintedText(doc, "医嘱本")
-        Assert.Contains("医嘱本", strText)
-        Assert.Contains("C2", strText)
+        AssertPrinted(doc, "医嘱本", "C2")
     End Sub
 
     <Fact>
@@ -160,9 +151,7 @@ Public Class PrintTests
 
         Dim doc As New PrintRemind With {.nRemindCount = 1, .strCreator = "赵医生"}
         Row(doc.dtDataSource)
-        Dim strText As String = PrintedText(doc, "提醒列表")
-        Assert.Contains("提醒列表", strText)
-        Assert.Contains("C0", strText)
+        AssertPrinted(doc, "提醒列表", "C0")
 
     End Sub
 End Class
