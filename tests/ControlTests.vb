@@ -231,6 +231,14 @@ Public Class ControlTests
     End Sub
 
     <Fact>
+    Public Sub EveryImageResourceLoads()
+        Dim resources As Type = GetType(ToolButton).Assembly.GetType("My.Resources.Resources")
+        Dim images = resources.GetProperties(Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).Where(Function(p) p.PropertyType Is GetType(Bitmap)).ToList()
+        Assert.Equal(77, images.Count)
+        Assert.All(images, Sub(p) Assert.NotNull(p.GetValue(Nothing, Nothing)))
+    End Sub
+
+    <Fact>
     Public Sub SmallControlsShowWhatTheyAreGiven()
         Dim icon As New IconControl With {.ActTitle = "手术", .ActDepict = "阑尾切除"}
         Dim lbl As New LabelControl With {.Text = "这是一段很长很长的病情说明文字", .TipText = "提示文字", .Width = 80}
