@@ -43,18 +43,21 @@ Namespace VicoLib
 
         Private Const ArrowWidth As Integer = 16
 
+        Private m_bOnArrow As Boolean
+
         Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
-            If e.Button = MouseButtons.Left AndAlso e.X >= Width - ArrowWidth AndAlso ContextMenuStrip IsNot Nothing Then
-                ContextMenuStrip.Show(Me, New Point(0, Height))
-                Return
-            End If
+            ' The click the button raises as the left button comes up over the arrow opens the menu.
+            m_bOnArrow = e.Button = MouseButtons.Left AndAlso e.X >= Width - ArrowWidth
             MyBase.OnMouseUp(e)
+            m_bOnArrow = False
         End Sub
 
         Protected Overrides Sub OnClick(ByVal e As EventArgs)
-            ' A click on the arrow part only opens the menu.
-            If PointToClient(Cursor.Position).X >= Width - ArrowWidth AndAlso ContextMenuStrip IsNot Nothing AndAlso ContextMenuStrip.Visible Then Return
-            MyBase.OnClick(e)
+            If m_bOnArrow AndAlso ContextMenuStrip IsNot Nothing Then
+                ContextMenuStrip.Show(Me, New Point(0, Height))
+            Else
+                MyBase.OnClick(e)
+            End If
         End Sub
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
