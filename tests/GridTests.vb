@@ -24,9 +24,11 @@ Public Class GridTests
         grid.Columns.Add(New DataGridViewContinueInputColumn With {.DictionaryType = IHDEnumOuterCodingIndex.治疗费, .Editable = True})
         grid.Rows.Add()
         Using f = Host(grid, New Size(700, 200))
-            ' Mono makes a form's binding context on first use and rebinds the grid then, which ends
-            ' an edit under way; a host form has it long before, so it is made here first.
-            Assert.NotNull(f.BindingContext)
+            ' The first edit on a fresh form, ended with no pick, leaves the cell empty.
+            Edit(grid, 2)
+            Assert.True(grid.IsCurrentCellInEditMode)
+            grid.EndEdit()
+            Assert.Equal("", If(grid.Rows(0).Cells(2).Value, ""))
             Dim cal As VicoLib.ExtentCalendar = Edit(grid, 0)
             cal.Value = New Date(2024, 5, 6)
             grid.EndEdit()

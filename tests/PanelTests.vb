@@ -40,20 +40,29 @@ Public Class PanelTests
         Dim dtOld As Date = Date.Today.AddDays(-10)
         store.ClinicRecs.Add(New IHDClinicRec With {.strPatientID = "P400", .strName = "周八", .dtVisitDate = dtOld, .nVisitNO = 3})
         store.ClinicRecs.Add(New IHDClinicRec With {.strPatientID = "P400", .strName = "周八", .dtVisitDate = Date.Today, .nVisitNO = 9})
-        store.OutpPrescs.Add(New IHDOutpPresc With {.dtVisitDate = dtOld, .nVisitNO = 3, .nPrescNO = 1, .strDrugName = "布洛芬", .strPrescClass = "1", .dAmount = 2, .dCost = 12.5D})
+        store.ClinicRecs.Add(New IHDClinicRec With {.strPatientID = "P500", .strName = "吴九", .dtVisitDate = dtOld, .nVisitNO = 4})
+        store.OutpPrescs.Add(New IHDOutpPresc With {.dtVisitDate = dtOld, .nVisitNO = 3, .nPrescNO = 1, .strDrugName = "布洛芬", .strPrescClass = "1", .dAmount = 2, .dCost = 12.5D, .eChargeItemClass = IHDEnumChargeItemClass.成药})
+        store.OutpPrescs.Add(New IHDOutpPresc With {.dtVisitDate = dtOld, .nVisitNO = 3, .nPrescNO = 1, .strDrugName = "维生素C", .eChargeItemClass = IHDEnumChargeItemClass.成药})
         store.OutpPrescs.Add(New IHDOutpPresc With {.dtVisitDate = Date.Today, .nVisitNO = 9, .nPrescNO = 2, .strDrugName = "当前处方药"})
+        store.OutpPrescs.Add(New IHDOutpPresc With {.dtVisitDate = dtOld, .nVisitNO = 4, .nPrescNO = 5, .strDrugName = "阿莫西林"})
         Dim panel As New HisPrescPanel
         panel.SetPrescClass(New IHDOutpPrescClassList From {New IHDOutpPrescClass With {.strPrescClass = "1", .strPrescAlias = "西药"}})
         Using f = Host(panel, New Size(800, 300))
             panel.UpdateHisOrders(New GlobalType.Struct_OUTPVisitInfo With {.strPatientID = "P400", .strName = "周八", .dtVisitDate = Date.Today, .nVisitNO = 9})
             Dim grid As DataGridView = Field(panel, "m_dgViewHisOrders")
+            Dim nDrugName As Integer = CType(Field(panel, "DrugName"), DataGridViewColumn).Index
             ' The current visit is left out.
-            Assert.Equal(1, grid.Rows.Count)
-            Assert.Equal("布洛芬", grid.Rows(0).Cells(CType(Field(panel, "DrugName"), DataGridViewColumn).Index).Value)
+            Assert.Equal({"布洛芬", "维生素C"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells(nDrugName).Value).ToArray())
             Assert.Equal("西药", grid.Rows(0).Cells(CType(Field(panel, "ItemClass"), DataGridViewColumn).Index).Value)
             Assert.Equal("12.50", grid.Rows(0).Cells(CType(Field(panel, "Cost"), DataGridViewColumn).Index).Value)
+            ' Picking one 成药 row picks its whole prescription; the next patient's list still loads.
+            grid.ClearSelection()
+            grid.Rows(0).Selected = True
+            Assert.True(grid.Rows(1).Selected)
+            panel.UpdateHisOrders(New GlobalType.Struct_OUTPVisitInfo With {.strPatientID = "P500", .strName = "吴九", .dtVisitDate = Date.Today, .nVisitNO = 1})
+            Assert.Equal({"阿莫西林"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells(nDrugName).Value).ToArray())
         End Using
         ' The query is logged as the history prescription business.
-        Assert.Equal(CInt(GlobalType.IHDEnumBusinessTypes.历史处方查询_2), store.BusinessLogs.Single().nBusinessType)
+        Assert.All(store.BusinessLogs, Sub(l) Assert.Equal(CInt(GlobalType.IHDEnumBusinessTypes.历史处方查询_2), l.nBusinessType))
     End Sub
 End Class

@@ -117,7 +117,12 @@ Public Class HisPrescPanel
     Public Sub UpdateHisOrders(ByVal stVisitInfo As Struct_OUTPVisitInfo)
         Dim ndtServer As DateTime
 
+        ' Mono raises SelectionChanged while Rows.Clear removes the rows, so grouping is off meanwhile
+        ' (as in VisibleChanged) and back as it was afterwards.
+        Dim bSelectChangeActive As Boolean = m_bSelectChangeActive
+        m_bSelectChangeActive = False
         Me.m_dgViewHisOrders.Rows.Clear()
+        m_bSelectChangeActive = bSelectChangeActive
 
         Dim nGetRecresult As Integer = -1
         Dim lstOutpFees As IHDOutpPrescList

@@ -972,6 +972,15 @@ Public Class VicoDataGridView
     Protected Overrides Sub OnEnter(ByVal e As System.EventArgs)
     End Sub
 
+    ''' <summary>
+    ''' Mono makes a form's BindingContext on its first use and then rebinds the grid, which ends an
+    ''' edit under way (a combo editor binding its list is such a use), so it is made here first.
+    ''' </summary>
+    Protected Overrides Sub OnHandleCreated(ByVal e As System.EventArgs)
+        MyBase.OnHandleCreated(e)
+        Dim clsBindingContext As BindingContext = Me.BindingContext
+    End Sub
+
     Protected Overrides Sub OnRowStateChanged(ByVal rowIndex As Integer, ByVal e As System.Windows.Forms.DataGridViewRowStateChangedEventArgs)
         ' ReadOnly changes never raise RowStateChanged from this grid. Other state changes, such
         ' as selection, still do.

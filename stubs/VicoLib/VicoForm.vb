@@ -10,7 +10,7 @@ Namespace VicoLib
             DoubleBuffer
         End Enum
 
-        Protected Friend WithEvents pnl_MainTop As New Panel With {.Name = "pnl_MainTop", .Dock = DockStyle.Top, .Height = 30}
+        Protected Friend WithEvents pnl_MainTop As New Panel With {.Name = "pnl_MainTop", .Dock = DockStyle.Top, .Height = 7}
         Protected Friend WithEvents pnl_MainTopMiddle As New Panel With {.Name = "pnl_MainTopMiddle", .Dock = DockStyle.Fill}
         Protected Friend WithEvents pnl_MainTopRight As New Panel With {.Name = "pnl_MainTopRight", .Dock = DockStyle.Right, .Width = 8}
         Protected Friend WithEvents pnl_MainBottom As New Panel With {.Name = "pnl_MainBottom", .Dock = DockStyle.Bottom, .Height = 8}
@@ -64,6 +64,7 @@ Namespace VicoLib
         Public Sub New(ByVal Owner As Form, ByVal Prompt As String, ByVal Details As String, ByVal Title As String,
                        ByVal Buttons As MessageBoxButtons, ByVal Icons As MessageBoxIcon, ByVal DefaultButton As MessageBoxDefaultButton)
             Me.Owner = Owner
+            pnl_MainTop.Height = 30
             TitleText = Title
             StartPosition = If(Owner Is Nothing, FormStartPosition.CenterScreen, FormStartPosition.CenterParent)
             ClientSize = New Size(360, 170)
