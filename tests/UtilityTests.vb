@@ -125,6 +125,12 @@ Public Class UtilityTests
         Dim strAD As String = File.ReadAllText(Path.Combine(strLogDir, strDay & ".jyjfLogAD"))
         Assert.Contains("managed " & strMark, strAD)
         Assert.Contains("inner " & strMark, strAD)
+        ' GlobalFunc's writers make the day's file under EmrsLog.
+        GlobalFunc.WriteLogEntry("entry " & strMark)
+        GlobalFunc.WriteExceptionToLog(New ArgumentException("fault " & strMark))
+        Dim strEmrsLog As String = File.ReadAllText(Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EmrsLog"), "*" & strDay & ".log").Single())
+        Assert.Contains("entry " & strMark, strEmrsLog)
+        Assert.Contains("fault " & strMark, strEmrsLog)
 
         ' Lengths count GBK bytes unless Unicode is asked for.
         Assert.True(clsValidate.MaxLengthValidate("ab中", 4, False))
@@ -137,5 +143,25 @@ Public Class UtilityTests
         Assert.Equal("中文", row("name"))
         Assert.True(clsValidate.IsNumericObj("12.5"))
         Assert.False(clsValidate.IsDateObj("不是日期"))
+    End Sub
+
+    <Fact>
+    Public Sub SetNetDiskUserInfoReadsEachEntryOfTheSettingFile()
+        ' The file is read where the code looks for it: the program folder cut at its last backslash.
+        Dim strFile As String = Application.ExecutablePath.Substring(0, Application.ExecutablePath.LastIndexOf("\") + 1) & "\NetDiskSetting.xml"
+        Dim key As Byte() = Security.Cryptography.SHA256.Create().ComputeHash(Text.Encoding.UTF8.GetBytes(Configuration.ConfigurationManager.AppSettings("SymmetricKey")))
+        Dim strPassword As String
+        Using aes = Security.Cryptography.Aes.Create()
+            Dim plain As Byte() = Text.Encoding.UTF8.GetBytes("口令1")
+            strPassword = Convert.ToBase64String(aes.CreateEncryptor(key, key.Take(16).ToArray()).TransformFinalBlock(plain, 0, plain.Length))
+        End Using
+        Try
+            File.WriteAllText(strFile, "<NetDiskSetting><disk path=""\\server\share"" user=""doc"" password=""" & strPassword & """/></NetDiskSetting>")
+            Assert.True(GlobalFunc.SetNetDiskUserInfo())
+            File.WriteAllText(strFile, "<NetDiskSetting><disk path=""\\server\share"" user=""doc""/></NetDiskSetting>")
+            Assert.False(GlobalFunc.SetNetDiskUserInfo())
+        Finally
+            File.Delete(strFile)
+        End Try
     End Sub
 End Class

@@ -2308,7 +2308,9 @@ Public Module GlobalFunc
                 Dim strExcepDetail As String = "工程：{0}" & Chr(13) & "方法：{1}" & Chr(13) & "错误信息：{2}" & Chr(13) & "堆栈跟踪：{3}" & Chr(13)
                 strExceptionInfo = String.Format(strExcepDetail, ex.Source, ex.TargetSite, ex.Message, ex.StackTrace)
                 ' The log writer is set up again on every call: one file per day, in the EmrsLog
-                ' folder next to the executable. Logging errors are ignored.
+                ' folder next to the executable. Logging errors are ignored. Mono's writer does not
+                ' create its CustomLocation folder, so it is made first.
+                IO.Directory.CreateDirectory(My.Application.Info.DirectoryPath & "\EmrsLog")
                 My.Application.Log.DefaultFileLogWriter.Location = Microsoft.VisualBasic.Logging.LogFileLocation.Custom
                 My.Application.Log.DefaultFileLogWriter.CustomLocation = My.Application.Info.DirectoryPath & "\EmrsLog"
                 My.Application.Log.DefaultFileLogWriter.LogFileCreationSchedule = Microsoft.VisualBasic.Logging.LogFileCreationScheduleOption.Daily
@@ -2323,6 +2325,8 @@ Public Module GlobalFunc
         ' 写入日志信息
         If bWriteLog = True Then
             Try
+                ' Mono's log writer does not create its CustomLocation folder, so it is made first.
+                IO.Directory.CreateDirectory(My.Application.Info.DirectoryPath & "\EmrsLog")
                 My.Application.Log.DefaultFileLogWriter.Location = Microsoft.VisualBasic.Logging.LogFileLocation.Custom
                 My.Application.Log.DefaultFileLogWriter.CustomLocation = My.Application.Info.DirectoryPath & "\EmrsLog"
                 My.Application.Log.DefaultFileLogWriter.LogFileCreationSchedule = Microsoft.VisualBasic.Logging.LogFileCreationScheduleOption.Daily
@@ -2442,9 +2446,9 @@ Public Module GlobalFunc
                         ' Each child of NetDiskSetting must have path, user and password
                         ' attributes. The first missing one stops the loop and returns False, and
                         ' entries already set up stay in place.
-                        Dim strPath As String = nodeSetting.ChildNodes.Item(j).Attributes.Item("path").Value
-                        Dim strUser As String = nodeSetting.ChildNodes.Item(j).Attributes.Item("user").Value
-                        Dim strPassword As String = nodeSetting.ChildNodes.Item(j).Attributes.Item("password").Value
+                        Dim strPath As String = nodeSetting.ChildNodes.Item(j).Attributes.ItemOf("path").Value
+                        Dim strUser As String = nodeSetting.ChildNodes.Item(j).Attributes.ItemOf("user").Value
+                        Dim strPassword As String = nodeSetting.ChildNodes.Item(j).Attributes.ItemOf("password").Value
                         Dim objSymmetricMethod As SymmetricMethod = New SymmetricMethod
                         ' The stored password is decrypted before it is handed to net use.
                         strPassword = objSymmetricMethod.Decrypto(strPassword)
