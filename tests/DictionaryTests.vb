@@ -112,7 +112,9 @@ Public Class DictionaryTests
     <Fact>
     Public Sub DictionaryFormReturnsTheChosenItemAndTakesLettersOnly()
 
-        AddDictionary(FreshStore(), IHDEnumOuterCodingIndex.手术, "AXQC|阑尾切除|S01", "DNQC|胆囊切除|S02")
+        Dim store = FreshStore()
+        AddDictionary(store, IHDEnumOuterCodingIndex.手术, "AXQC|阑尾切除|S01", "DNQC|胆囊切除|S02")
+        AddDictionary(store, IHDEnumOuterCodingIndex.膳食, Enumerable.Range(1, 10).Select(Function(i) $"SS{i}|膳食{i}|D{i}").ToArray())
         Dim dlg As New DictionaryForm
         Dim strTyped As String = Nothing
         Dim nResult As Integer = -1
@@ -127,6 +129,23 @@ Public Class DictionaryTests
         Assert.Equal("dn", strTyped)
         Assert.Equal(0, nResult)
         Assert.Equal("胆囊切除", dlg.GetDictItem().strItemName)
+        ' The same dialog pages on through ten items, then opens again for 手术 from its first item.
+        AnswerDialogs(Sub() dlg.ShowDict(IHDEnumOuterCodingIndex.膳食, Point.Empty),
+            Function(f)
+                For Each key In {Keys.PageDown, Keys.Down, Keys.Enter}
+                    Invoke(f, "DictionaryForm_KeyDown", f, New KeyEventArgs(key))
+                Next
+                Return True
+            End Function)
+        Assert.Equal("膳食10", dlg.GetDictItem().strItemName)
+        Dim items As New List(Of String)
+        closed = AnswerDialogs(Sub() dlg.ShowDict(IHDEnumOuterCodingIndex.手术, Point.Empty),
+            Function(f)
+                items.AddRange(CType(Field(f, "lst_Items"), ListBox).Items.Cast(Of String)())
+                Return False
+            End Function)
+        Assert.Equal(1, closed.Count)
+        Assert.Equal({"1：阑尾切除", "2：胆囊切除"}, items)
         ' A dictionary the server does not have gives 6062 without showing the dialog.
         Assert.Equal(6062, New DictionaryForm().ShowDict(IHDEnumOuterCodingIndex.血费, Point.Empty))
     End Sub

@@ -124,11 +124,11 @@ Public Class DictionaryForm
 #Region "Methods"
 
     Public Function ShowDict(ByVal eOuterCodingIndex As IHDEnumOuterCodingIndex, ByVal ptLocation As Point) As Integer
+        m_nCurrentPage = 0
         If GetDict(eOuterCodingIndex) Then
             m_ptDictLocation = ptLocation
             ' This limits the input to the configured code length; a missing length gives 0.
             GlobalFunc.SetDBMaxLenth(etxt_Input, VicoLib.ExtendedTextbox.KeystrokeOption.KeystrokeAlphabet, m_dictDictionaries(eOuterCodingIndex).nOuterCodeLength.GetValueOrDefault())
-            m_nCurrentPage = 0
             ShowDialog()
         Else
             m_nReturnCode = 6062
