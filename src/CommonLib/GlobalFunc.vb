@@ -2309,13 +2309,15 @@ Public Module GlobalFunc
                 strExceptionInfo = String.Format(strExcepDetail, ex.Source, ex.TargetSite, ex.Message, ex.StackTrace)
                 ' The log writer is set up again on every call: one file per day, in the EmrsLog
                 ' folder next to the executable. Logging errors are ignored. Mono's writer does not
-                ' create its CustomLocation folder, so it is made first.
+                ' create its CustomLocation folder, so it is made first; it keeps the file open and
+                ' another thread's writer cannot share it, so the writer is closed after each entry.
                 IO.Directory.CreateDirectory(My.Application.Info.DirectoryPath & "\EmrsLog")
                 My.Application.Log.DefaultFileLogWriter.Location = Microsoft.VisualBasic.Logging.LogFileLocation.Custom
                 My.Application.Log.DefaultFileLogWriter.CustomLocation = My.Application.Info.DirectoryPath & "\EmrsLog"
                 My.Application.Log.DefaultFileLogWriter.LogFileCreationSchedule = Microsoft.VisualBasic.Logging.LogFileCreationScheduleOption.Daily
                 My.Application.Log.WriteException(ex, TraceEventType.Error, strExceptionInfo & DateTime.Now.ToString)
                 My.Application.Log.DefaultFileLogWriter.Flush()
+                My.Application.Log.DefaultFileLogWriter.Close()
             Catch e As Exception
             End Try
         End If
@@ -2325,13 +2327,15 @@ Public Module GlobalFunc
         ' 写入日志信息
         If bWriteLog = True Then
             Try
-                ' Mono's log writer does not create its CustomLocation folder, so it is made first.
+                ' Mono's log writer does not create its CustomLocation folder, so it is made first;
+                ' it is closed after the entry, as another thread's writer cannot share the open file.
                 IO.Directory.CreateDirectory(My.Application.Info.DirectoryPath & "\EmrsLog")
                 My.Application.Log.DefaultFileLogWriter.Location = Microsoft.VisualBasic.Logging.LogFileLocation.Custom
                 My.Application.Log.DefaultFileLogWriter.CustomLocation = My.Application.Info.DirectoryPath & "\EmrsLog"
                 My.Application.Log.DefaultFileLogWriter.LogFileCreationSchedule = Microsoft.VisualBasic.Logging.LogFileCreationScheduleOption.Daily
                 My.Application.Log.WriteEntry(strLogEntry)
                 My.Application.Log.DefaultFileLogWriter.Flush()
+                My.Application.Log.DefaultFileLogWriter.Close()
             Catch ex As Exception
             End Try
         End If
