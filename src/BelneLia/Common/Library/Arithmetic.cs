@@ -955,18 +955,18 @@ namespace BelneLia.Common.Library {
 						break;
 					case EOpCode.CRND:
 						d1 = (double)stack.Pop();
-						if (d1 < 0)
+						if (d1 <= 0)
 							stack.Push(0.0);
 						else {
 							if (this.fRandom == null)
 								this.fRandom = new Random();
-							stack.Push((double)this.fRandom.Next(1, (int)d1));
+							stack.Push((double)this.fRandom.Next(1, (int)d1 + 1));
 						}
 						break;
 					case EOpCode.CPOW:
 						d1 = (double)stack.Pop();
 						d2 = (double)stack.Pop();
-						if (d2 == 0.0)
+						if (d1 == 0.0)
 							stack.Push(1.0);
 						else
 							stack.Push(Math.Pow(d2,d1));
@@ -1007,7 +1007,7 @@ namespace BelneLia.Common.Library {
 								this.fRandom = new Random();
 							// Rolls a dice with d2 sides, d1 times, and sums the results.
 							for (int j=(int)d1; j>0; j--)
-								sum += fRandom.Next(1, (int)d2);
+								sum += fRandom.Next(1, (int)d2 + 1);
 							stack.Push(sum);
 						}
 						break;
@@ -1100,10 +1100,10 @@ namespace BelneLia.Common.Library {
 							stack.Push(string.Compare(op2.ToString(), op1.ToString(), true, System.Globalization.CultureInfo.InvariantCulture) != 0 ? 1.0 : 0.0);
 						break;
 					case EOpCode.CAND:
-						stack.Push(((double)stack.Pop() != 0 && (double)stack.Pop() != 0) ? 1.0 : 0.0);
+						stack.Push(((double)stack.Pop() != 0 & (double)stack.Pop() != 0) ? 1.0 : 0.0);
 						break;
 					case EOpCode.COR:
-						stack.Push(((double)stack.Pop() != 0 || (double)stack.Pop() != 0) ? 1.0 : 0.0);
+						stack.Push(((double)stack.Pop() != 0 | (double)stack.Pop() != 0) ? 1.0 : 0.0);
 						break;
 					// All three arguments are already evaluated, so both branches run before one
 					// is chosen. Pop order is the false value, then the true value, then the
