@@ -58,11 +58,8 @@ namespace BelneLia.Common.Library
 		{
 			get
 			{
-				//If assembly has not been yet expression to Assembly or has changed
-				if (fAssembly == null)
-				{
-					Compile();
-				}
+				//Variables are compiled in as constants, so compile expression and current variables to Assembly
+				Compile();
 				return Solve();
 			}
 		}
@@ -107,6 +104,16 @@ namespace BelneLia.Common.Library
 			CompilerParameters cp = new CompilerParameters();
 			cp.GenerateInMemory = true;
 			CompilerResults cr = codeProvider.CompileAssemblyFromSource(cp, sb.ToString());
+			if (cr.Errors.HasErrors)
+			{
+				StringBuilder errors = new StringBuilder();
+				foreach (CompilerError error in cr.Errors)
+				{
+					errors.AppendLine(error.ToString());
+				}
+				fAssembly = null;
+				throw new InvalidOperationException(errors.ToString());
+			}
 			fAssembly = cr.CompiledAssembly;
 		}
 
