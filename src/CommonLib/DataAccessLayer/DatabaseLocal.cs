@@ -31,7 +31,7 @@ namespace CommonLib.DataAccessLayer
             if (sqlStr.ToUpperInvariant().StartsWith("SELECT") || sqlStr.ToUpperInvariant().StartsWith("(SELECT"))
             {
                 DataTable data = new DataTable();
-                using (conn)
+                using (conn = new SQLiteConnection(connString))
                 {
                     open();
                     command.Connection = conn;
@@ -42,7 +42,7 @@ namespace CommonLib.DataAccessLayer
             }
             else
             {
-                using (conn)
+                using (conn = new SQLiteConnection(connString))
                 {
                     open();
                     command.Connection = conn;
@@ -83,7 +83,7 @@ namespace CommonLib.DataAccessLayer
             {
                 command.Parameters.AddWithValue("@param" + i, args[i]);
             }
-            using (conn)
+            using (conn = new SQLiteConnection(connString))
             {
                 open();
                 command.Connection = conn;
@@ -111,7 +111,7 @@ namespace CommonLib.DataAccessLayer
             {
                 command.Parameters.AddWithValue("@param" + i, args[i]);
             }
-            using (conn)
+            using (conn = new SQLiteConnection(connString))
             {
                 open();
                 command.Connection = conn;
@@ -142,7 +142,7 @@ namespace CommonLib.DataAccessLayer
                 {
                     command.Parameters.AddWithValue("@param" + i, args[i]);
                 }
-                using (conn)
+                using (conn = new SQLiteConnection(connString))
                 {
                     open();
                     command.Connection = conn;
@@ -221,7 +221,7 @@ namespace CommonLib.DataAccessLayer
             if (sqlStr.ToUpperInvariant().StartsWith("SELECT") || sqlStr.ToUpperInvariant().StartsWith("(SELECT"))
             {
                 DataTable data = new DataTable();
-                using (conn)
+                using (conn = new SQLiteConnection(connString))
                 {
                     open();
                     SQLiteDataAdapter adapter = new SQLiteDataAdapter(sqlStr, conn);
@@ -231,7 +231,7 @@ namespace CommonLib.DataAccessLayer
             }
             else
             {
-                using (conn)
+                using (conn = new SQLiteConnection(connString))
                 {
                     open();
                     SQLiteCommand command = new SQLiteCommand(sqlStr, conn);
@@ -261,7 +261,7 @@ namespace CommonLib.DataAccessLayer
         public int nonQueryUpdate(string sqlStr)
         {
             int result = -1;
-            using (conn)
+            using (conn = new SQLiteConnection(connString))
             {
                 open();
                 SQLiteCommand command = new SQLiteCommand(sqlStr, conn);
@@ -281,7 +281,7 @@ namespace CommonLib.DataAccessLayer
             if (sqlStr.ToUpperInvariant().StartsWith("SELECT") || sqlStr.ToUpperInvariant().StartsWith("(SELECT"))
             {
                 string result = null;
-                using (conn)
+                using (conn = new SQLiteConnection(connString))
                 {
                     open();
                     SQLiteCommand command = new SQLiteCommand(sqlStr, conn);
@@ -320,7 +320,15 @@ namespace CommonLib.DataAccessLayer
 
         public void open()
         {
-            conn.Open();
+            try
+            {
+                conn.Open();
+            }
+            catch (ObjectDisposedException)
+            {
+                conn = new SQLiteConnection(connString);
+                conn.Open();
+            }
         }
 
         private static byte[] Key = new byte[32] { 0x01, 0x02, 0x03, 0x04, 0x05, 0x06, 0x07, 0x08, 0x09, 0x0A,
