@@ -36,6 +36,7 @@ namespace CommonLib.DataAccessLayer
                 "sortieId = @param5, " +
                 "timestamp = @param6, " +
                 "description = @param7, " +
+                "training = NULLIF(@param8, '0'), " +
                 "syncApp = 1;";
             string pilotQuery = "INSERT INTO victories SET " +
                 "datetime = @param0, " +
@@ -47,6 +48,7 @@ namespace CommonLib.DataAccessLayer
                 "timestamp = @param6, " +
                 "description = @param7, " +
                 "syncApp = 1, " +
+                "training = NULLIF(@param8, '0'), " +
                 "pilotRankId = 0;";
             string lsoQuery = "INSERT INTO lsoGrades SET " +
                 "characterId = @param0, " +
@@ -143,7 +145,8 @@ namespace CommonLib.DataAccessLayer
                             mission.characterId.ToString(),
                             id.ToString(),
                             mission.timestamp.ToString("yyyy-MM-dd HH:mm:ss"),
-                            victory.description
+                            victory.description,
+                            training
                         });
                     }
                     else
@@ -157,7 +160,8 @@ namespace CommonLib.DataAccessLayer
                             mission.characterId.ToString(),
                             id.ToString(),
                             mission.timestamp.ToString("yyyy-MM-dd HH:mm:ss"),
-                            victory.description
+                            victory.description,
+                            training
                         });
                     }
 
