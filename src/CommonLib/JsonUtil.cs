@@ -69,7 +69,7 @@ namespace CommonLib
                 }
             }
             catch
-            { }
+            { throw; }
             return dt;
         }
 
