@@ -161,6 +161,11 @@ namespace CommonLib
             {
                 throw;
             }
+            finally
+            {
+                if (cmd.Connection != null)
+                    cmd.Connection.Dispose();
+            }
         }
 
         /// <summary>
@@ -312,7 +317,7 @@ namespace CommonLib
             try
             {
                 PrepareCommandForThread(cmd, null, cmdType, cmdText, null);
-                SqlDataReader rdr = cmd.ExecuteReader();
+                SqlDataReader rdr = cmd.ExecuteReader(CommandBehavior.CloseConnection);
                 cmd.Parameters.Clear();
                 return rdr;
             }
@@ -501,7 +506,7 @@ namespace CommonLib
 
             string strSql = string.Format("insert into {0}({1}) values ({2});select @@IDENTITY", TableName, fieldstr.Replace("@", ""), fieldstr);
             object obj = ExecuteScalar(CommandType.Text, strSql, GetAddParameters(fields));
-            if (obj == null)
+            if (obj == null || obj == DBNull.Value)
             {
                 return 0;
             }
