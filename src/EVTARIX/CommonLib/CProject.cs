@@ -110,7 +110,7 @@ namespace EVTARIX.CommonLib
 		public CProject (string pathname, PROJECT_TYPE type, string extension)
 			{
 			fProjectPathName	= pathname;
-			fProjectFolder		= pathname.TrimEnd(extension.ToCharArray());
+			fProjectFolder		= pathname.EndsWith(extension) ? pathname.Substring(0, pathname.Length - extension.Length) : pathname;
 			fProjectContent		= new CProjectContent();
 
 			if (type == PROJECT_TYPE.PROJECT_NEW)
@@ -159,6 +159,8 @@ namespace EVTARIX.CommonLib
 			{
 			try
 				{
+				if (fFileStream != null)
+					fFileStream.Close();
 				fFileStream = new FileStream(pathname, FileMode.Create);
 				}
 			catch
