@@ -15,6 +15,7 @@ namespace Pritatro.Common.Communication.CommonUtil
         LegacyRadio     = 1,
         [EnumMember]
         FrodoRadio      = 2,
+        [EnumMember]
         NotAvailble     = 3
     }
 }
