@@ -6,6 +6,7 @@ namespace Pritatro.Common.Communication.CommonUtil
     [DataContract]
     public enum FPGAStatus : byte
     {
+        [EnumMember]
         None = 0,//Not Support Frodo   
         [EnumMember]
         Empty = 1,//Empty, No FPGA in the slot
