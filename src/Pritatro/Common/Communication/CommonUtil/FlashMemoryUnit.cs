@@ -158,8 +158,11 @@ namespace Pritatro.Common.Communication.CommonUtil
             unit._size = this._size;
             unit._stuff = this._stuff;
             unit._alignment = this._alignment;
-            unit._data = new byte[this._data.Length];
-            Array.Copy(this._data, unit._data, unit._size);
+            if (this._data != null)
+            {
+                unit._data = new byte[this._data.Length];
+                Array.Copy(this._data, unit._data, unit._size);
+            }
             return unit;
         }
 
