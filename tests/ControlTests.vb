@@ -1,4 +1,4 @@
-' Jobs 1, 2, 7 and 10 to 17: the start-up splash, message boxes, the order display, the charts,
+' The start-up splash, message boxes, the order display, the charts,
 ' the navigation bar and the small controls, driven as a caller would under Xvfb.
 Public Class ControlTests
     <Fact>

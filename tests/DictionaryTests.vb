@@ -1,4 +1,4 @@
-' Jobs 3 to 5: the dictionary input and its popup, the dictionary dialog, and the extended input
+' The dictionary input and its popup, the dictionary dialog, and the extended input
 ' box, on dictionaries put in the server stand-in's store.
 Public Class DictionaryTests
     Private Shared Sub AddDictionary(store As CIHDStoreData, e As IHDEnumOuterCodingIndex, ParamArray items As String())

@@ -1,4 +1,4 @@
-' Jobs 6 and 7: VicoDataGridView with each of the library's column types, each cell edited through
+' VicoDataGridView with each of the library's column types, each cell edited through
 ' its editing control, and ComboBoxEx.
 Public Class GridTests
     Private Shared Function Edit(grid As VicoDataGridView, nColumn As Integer) As Control

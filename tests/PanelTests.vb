@@ -1,4 +1,4 @@
-' Jobs 8 and 9: the patient info panel and the history prescriptions panel, on records put in the
+' The patient info panel and the history prescriptions panel, on records put in the
 ' server stand-in's store.
 Public Class PanelTests
     <Fact>

@@ -1,4 +1,4 @@
-' Job 18 (print preview) and the rules printing rests on: template reading and its fallbacks,
+' Print preview and the rules printing rests on: template reading and its fallbacks,
 ' margins and the bind line, page ranges and page counting.
 Public Class PrintRuleTests
     ''' <summary>A caller's own table print, which also reads back where a page's rows start.</summary>

@@ -1,4 +1,4 @@
-' Jobs 19 to 34: PrintTable and each document printed to the PDF printer on data the test makes.
+' PrintTable and each document printed to the PDF printer on data the test makes.
 Public Class PrintTests
     ''' <summary>A caller's own table print: PrintTable is made to be inherited, with its data set by the subclass.</summary>
     Private Class TablePrint

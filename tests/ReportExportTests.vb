@@ -1,4 +1,4 @@
-' Jobs 35 and 36: XML report printing through ReportPrintForm, and the Excel exports.
+' XML report printing through ReportPrintForm, and the Excel exports.
 Public Class ReportExportTests
     <Fact>
     Public Sub ReportPrintFormPrintsAnXmlReportWithItsStyleSheet()

@@ -1,4 +1,4 @@
-' Job 38: the formatting and parsing rules in GlobalFunc.
+' The formatting and parsing rules in GlobalFunc.
 Public Class RuleTests
     <Fact>
     Public Sub EachFormatAndGetPairRoundTrips()

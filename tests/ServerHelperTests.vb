@@ -1,4 +1,4 @@
-' Job 37: the server-backed helpers of GlobalFunc and GlobalType, against records put in the
+' The server-backed helpers of GlobalFunc and GlobalType, against records put in the
 ' server stand-in's store.
 Public Class ServerHelperTests
     Private Shared Function Patient(store As CIHDStoreData, strID As String, nVisit As Integer) As IHDInPatBasicInfo

@@ -1,4 +1,4 @@
-' Jobs 39 to 45: XMLParser, clsCompress, clsIniFile, GlobalAPI, USBMonitor, MeDNAPASS, and
+' XMLParser, clsCompress, clsIniFile, GlobalAPI, USBMonitor, MeDNAPASS, and
 ' clsValidate, clsManageException and clsLog.
 Imports System.Runtime.InteropServices
 
