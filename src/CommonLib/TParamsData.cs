@@ -72,7 +72,7 @@ namespace CommonLib
 
             string parms = string.Format(fmt, _userId, (int)_type, _left, _top, _width, _height, _directoryId, idList, _mainHandle);
 
-            PubUtil.WinExec(curPath + " " + parms, (int)1 | (int)8); //先显示，后重画，调用本地文档管理
+            PubUtil.WinExec(curPath + " " + parms, 1 | 8); //先显示，后重画，调用本地文档管理
             return parms;
         }
 
@@ -91,7 +91,7 @@ namespace CommonLib
                 _userId, (int)_type, _left, _top, _width, _height, _directoryId,
                 idList, _mainHandle, _fileNumber, _specieNo);
 
-            PubUtil.WinExec(curPath + " " + parms, (int)1 | (int)8);//先显示，后重画，调用本地文档管理
+            PubUtil.WinExec(curPath + " " + parms, 1 | 8);//先显示，后重画，调用本地文档管理
             return parms;
         }
         //Vista系统这个调用不能去掉，因为没有了DLL型的ActiveX，故采用exe方式调用。
@@ -139,7 +139,7 @@ namespace CommonLib
 
             string parms = string.Format(fmt, _userId, _mainHandle);
 
-            PubUtil.WinExec(curPath + " " + parms, (int)1 | (int)8);
+            PubUtil.WinExec(curPath + " " + parms, 1 | 8);
             return parms;
         }
 
@@ -155,7 +155,7 @@ namespace CommonLib
 
             string parms = string.Format(fmt, _userId, _mainHandle, idList);
 
-            PubUtil.WinExec(curPath + " " + parms, (int)1 | (int)8);
+            PubUtil.WinExec(curPath + " " + parms, 1 | 8);
             return parms;
         }
 
