@@ -111,7 +111,6 @@ namespace BelneLia.Common.Library
 				{
 					errors.AppendLine(error.ToString());
 				}
-				fAssembly = null;
 				throw new InvalidOperationException(errors.ToString());
 			}
 			fAssembly = cr.CompiledAssembly;
