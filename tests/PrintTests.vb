@@ -152,6 +152,8 @@ Public Class PrintTests
         Dim doc As New PrintRemind With {.nRemindCount = 1, .strCreator = "赵医生"}
         Row(doc.dtDataSource)
         AssertPrinted(doc, "提醒列表", "C0")
+        ' A list without rows still prints.
+        Assert.Contains("提醒列表", PrintedText(New PrintRemind, "提醒列表"))
 
     End Sub
 End Class

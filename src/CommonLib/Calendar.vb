@@ -73,6 +73,7 @@ Public Class PrintRemind
         ptEnd.Y = ptStart.Y
         '打印列名下面那根粗线
         ev.Graphics.DrawLine(Pens.Black, ptStart, ptEnd)
+        p.Dispose()
     End Sub
  
     Protected Overrides Sub PrintRecordLine(ByVal ev As System.Drawing.Printing.PrintPageEventArgs, ByVal nPrintedRowNumber As Integer, ByVal bRecordPrinted As Boolean, Optional ByVal bNeedPrintLine As Boolean = True)
@@ -120,6 +121,8 @@ Public Class PrintRemind
                 ptTemp.X = ptPrintStartPos.X + 1
                 ptTemp.Y = ptStartTemp.Y + 5
                 ev.Graphics.DrawString(strTemp, ftTemp, Brushes.Black, ptTemp)
+                ftTemp.Dispose()
+                PenTemp.Dispose()
             End If
         End If
     End Sub
@@ -145,7 +148,7 @@ Public Class PrintRemind
         ' Padding keeps the last record off the bottom two lines of a 40-row page so the totals
         ' drawn below it have room. With 40 rows, one blank row goes in before the last record,
         ' giving 41, so that record starts page 2.
-        If dtTemp.Rows.Count Mod 40 = 0 Then
+        If dtTemp.Rows.Count > 0 AndAlso dtTemp.Rows.Count Mod 40 = 0 Then
             row = dtTemp.NewRow
             row(0) = Space(6)
             dtTemp.Rows.InsertAt(row, dtTemp.Rows.Count - 1)
