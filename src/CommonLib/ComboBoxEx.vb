@@ -32,12 +32,12 @@ Partial Public Class ComboBoxEx
     Private m_fntFocusFont As System.Drawing.Font = Control.DefaultFont
 
     ''' <summary>
-    ''' These initializers run when the instance is created, so they take the control's starting
-    ''' colours and font, which LostFocus and EnabledChanged restore.
+    ''' These hold the colours and font that LostFocus and EnabledChanged restore; GotFocus
+    ''' captures them again whenever no font is held.
     ''' </summary>
     Private m_clrOldBackColor As System.Drawing.Color = BackColor
     Private m_clrOldForeColor As System.Drawing.Color = ForeColor
-    Private m_fntOldFont As System.Drawing.Font = Font
+    Private m_fntOldFont As System.Drawing.Font = Nothing
 
     <System.ComponentModel.Description("得到焦点时的背景颜色")> Public Property FocusBackColor() As System.Drawing.Color
         Get
@@ -84,6 +84,7 @@ Partial Public Class ComboBoxEx
                 BackColor = m_clrOldBackColor
                 ForeColor = m_clrOldForeColor
                 Font = m_fntOldFont
+                m_fntOldFont = Nothing
             End If
         End If
     End Sub
