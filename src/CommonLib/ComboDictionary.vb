@@ -14,6 +14,7 @@ Public Class ComboDictionary
     Private Declare Function ImmGetConversionStatus Lib "imm32.dll" (ByVal himc As Int32, ByRef lpdw As Int32, ByRef lpdw2 As Int32) As Int32
     Private Declare Function ImmGetContext Lib "imm32.dll" (ByVal hwnd As Int32) As Int32
     Private Declare Function ImmSimulateHotKey Lib "imm32.dll" (ByVal hwnd As Int32, ByVal dw As Int32) As Int32
+    Private Declare Function ImmReleaseContext Lib "imm32.dll" (ByVal hwnd As Int32, ByVal himc As Int32) As Int32
     Const IME_CMODE_FULLSHAPE As Integer = &H8
     Const IME_CHOTKEY_SHAPE_TOGGLE As Integer = &H11
 
@@ -666,7 +667,9 @@ Public Class ComboDictionary
 
             Dim intConversion As Int32
             Dim intTemp As Int32
-            ImmGetConversionStatus(ImmGetContext(intHwnd), intConversion, intTemp)
+            Dim intHimc As Int32 = ImmGetContext(intHwnd)
+            ImmGetConversionStatus(intHimc, intConversion, intTemp)
+            ImmReleaseContext(intHwnd, intHimc)
             ' If the IME is left in full-width mode, the simulated hotkey toggles it back to
             ' half-width.
             If (intConversion And IME_CMODE_FULLSHAPE) > 0 Then
