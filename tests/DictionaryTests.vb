@@ -17,7 +17,10 @@ Public Class DictionaryTests
 
     <Fact>
     Public Sub ComboDictionaryFindsAndSelectsAStoredDictionaryItem()
-        AddDictionary(FreshStore(), IHDEnumOuterCodingIndex.膳食, "LS|流食|D01", "BLS|半流食|D02", "PF|普食|D03")
+        Dim store = FreshStore()
+        AddDictionary(store, IHDEnumOuterCodingIndex.膳食, "LS|流食|D01", "BLS|半流食|D02", "PF|普食|D03")
+        ' An item without an input code is listed too.
+        store.Dictionaries.Single().clsCodeConfig.clsListItemInfo.Add(New IHDItemInfo With {.strItemName = "禁食", .strItemCode = "D04"})
         Dim cd As New ComboDictionary With {.DictionaryType = IHDEnumOuterCodingIndex.膳食, .Size = New Size(150, 24)}
         Dim selected As New List(Of IHDItemInfo)
         AddHandler cd.DictItemSelected, Sub(s, item) selected.Add(item)
@@ -26,7 +29,7 @@ Public Class DictionaryTests
             Dim popup As ComboDictionaryForm = Field(cd, "formDict")
             Assert.True(popup.Visible)
             Dim lst As ListBox = Field(popup, "lst_Items")
-            Assert.Equal(3, lst.Items.Count)
+            Assert.Equal(4, lst.Items.Count)
             ' Typing filters by input code: the exact code first, then codes that contain it.
             CType(Field(cd, "etxt_Input"), TextBox).Text = "ls"
             Assert.Equal(2, lst.Items.Count)

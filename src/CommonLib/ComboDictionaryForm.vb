@@ -405,11 +405,11 @@ Public Class ComboDictionaryForm
         For i As Integer = 0 To nItemCount - 1
             ' Reads rows from 8 * page onwards, so nItemCount must not exceed the rows left on the
             ' current page.
-            strShowText = CType(Me.m_dtblFiltedDict.Rows(8 * m_nCurrentPage + i).Item("ItemName"), String)
+            strShowText = Convert.ToString(Me.m_dtblFiltedDict.Rows(8 * m_nCurrentPage + i).Item("ItemName"))
             Me.lst_Items.Items.Add(SetShowedText(strShowText, 43))
 
 
-            Dim strInputCode As String = CType(m_dtblFiltedDict.Rows(8 * m_nCurrentPage + i).Item("InputCode"), String)
+            Dim strInputCode As String = Convert.ToString(m_dtblFiltedDict.Rows(8 * m_nCurrentPage + i).Item("InputCode"))
             ' Only the text after the last "[" is shown in the side list, with "%" appended, for
             ' example "ABC[12" becomes "12%". Codes without "[" still add an empty entry, so both
             ' lists keep one row per item and can be matched by index.
@@ -537,11 +537,14 @@ Public Class ComboDictionaryForm
 #Region "格式化字典提示内容"
     Private Function SetShowedText(ByVal strShowText As String, ByVal nMaxLength As Integer) As String
         ' Length is measured in bytes of the system default code page, not in characters. Longer
-        ' names keep their first nMaxLength - 2 bytes, leaving room for the ellipsis, for example
-        ' 50 bytes becomes 41 bytes plus "…".
+        ' names keep the whole characters of their first nMaxLength - 2 bytes, leaving room for
+        ' the ellipsis, for example 50 bytes becomes at most 41 bytes plus "…".
         Dim arrShowedTextBytes As Byte() = System.Text.Encoding.Default.GetBytes(strShowText)
         If arrShowedTextBytes.Length > nMaxLength Then
-            strShowText = System.Text.Encoding.Default.GetString(arrShowedTextBytes, 0, nMaxLength - 2) + "…"
+            Do While System.Text.Encoding.Default.GetByteCount(strShowText) > nMaxLength - 2
+                strShowText = strShowText.Substring(0, strShowText.Length - 1)
+            Loop
+            strShowText = strShowText + "…"
         End If
         Return strShowText
     End Function
@@ -594,7 +597,7 @@ Public Class ComboDictionaryForm
         ' Rows beyond the items on a short last page get no tooltip.
         If nSelectedItemIndex < Me.lst_Items.Items.Count And nSelectedItemIndex > -1 Then
             ' The tooltip is set on the sender, so it follows whichever list is hovered.
-            Me.tlt_Dictionary.SetToolTip(CType(sender, Control), CType(Me.m_dtblFiltedDict.Rows(8 * m_nCurrentPage + nSelectedItemIndex).Item("ItemName"), String))
+            Me.tlt_Dictionary.SetToolTip(CType(sender, Control), Convert.ToString(Me.m_dtblFiltedDict.Rows(8 * m_nCurrentPage + nSelectedItemIndex).Item("ItemName")))
         End If
     End Sub
 
