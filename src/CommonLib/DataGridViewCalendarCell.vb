@@ -229,14 +229,13 @@ Namespace CommonLib
         End Property
 
 		''' <summary>
-		''' DateFormat is copied after NullDisplayValue. By the rule above, the copy ends up with
-		''' the standard placeholder for its format unless the source's NullDisplayValue is Nothing
-		''' or empty.
+		''' NullDisplayValue is copied after DateFormat. By the rule above, the copy therefore
+		''' keeps the source's placeholder.
 		''' </summary>
 		Public Overrides Function Clone() As Object
 			Dim dataGridViewColumn As DataGridViewCalendarColumn = DirectCast(MyBase.Clone(), DataGridViewCalendarColumn)
-			dataGridViewColumn.NullDisplayValue = Me.NullDisplayValue
 			dataGridViewColumn.DateFormat = Me.DateFormat
+			dataGridViewColumn.NullDisplayValue = Me.NullDisplayValue
             dataGridViewColumn.RightMenuEnable = Me.RightMenuEnable
 			Return dataGridViewColumn
 		End Function 'Clone
@@ -253,9 +252,9 @@ Namespace CommonLib
 				Return MyBase.CellTemplate
 			End Get
 			Set(ByVal value As DataGridViewCell)
-				' Nothing is accepted. Any other template must be of a type that
-				' DataGridViewCalendarCell can be assigned to, or InvalidCastException is thrown.
-				If Value IsNot Nothing AndAlso Not Value.GetType().IsAssignableFrom(GetType(DataGridViewCalendarCell)) Then
+				' Nothing is accepted. Any other template must be a DataGridViewCalendarCell
+				' or derive from it, or InvalidCastException is thrown.
+				If Value IsNot Nothing AndAlso Not GetType(DataGridViewCalendarCell).IsAssignableFrom(Value.GetType()) Then
 					Throw New InvalidCastException("Must be a DataGridViewCalendarCell")
 				End If
 
