@@ -178,6 +178,7 @@ Public Class DataGridViewContinueInputColumn
         AddHandler dataGridViewColumn.LoadDictFailed, AddressOf Me.RaiseLoadDictFailed
         AddHandler dataGridViewColumn.DictionaryReadOnlyChanged, AddressOf Me.RaiseDictionaryReadOnlyChanged
         AddHandler dataGridViewColumn.DictionaryTextChanged, AddressOf Me.RaiseDictionaryTextChanged
+        AddHandler dataGridViewColumn.BeforeContinueInputDictionaryDropDown, AddressOf Me.RaiseBeforeDictionaryDropDown
         Return dataGridViewColumn
     End Function
 
