@@ -189,6 +189,8 @@ Namespace CommonLib
                 End If
 
                 If Me.DropDownStyle = ComboBoxStyle.DropDownList Then
+                    RemoveHandler Me.lblStatus.Paint, AddressOf Me.lblStatus_Paint
+                    RemoveHandler Me.lblStatus.Click, AddressOf Me.lblStatus_Click
                     AddHandler Me.lblStatus.Paint, AddressOf Me.lblStatus_Paint
                     AddHandler Me.lblStatus.Click, AddressOf Me.lblStatus_Click
                     If Me.EditingControlDataGridView IsNot Nothing Then
@@ -417,6 +419,9 @@ Namespace CommonLib
                 Return presult
             End If
             If Not TypeOf Me.DataGridView.EditingControl Is DataGridViewDynamicComboxEditingControl Then
+                Return presult
+            End If
+            If Me.OwningDynamicComboBoxColumn Is Nothing Then
                 Return presult
             End If
 
