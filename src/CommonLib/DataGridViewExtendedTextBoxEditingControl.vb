@@ -148,11 +148,12 @@ Public Class DataGridViewExtendedTextBoxEditingControl
 
         ' Inform the DataGridView of text change
         valueIsChanged = True
-        ' With no grid attached the call throws, and the method returns before the base
-        ' OnTextChanged runs, so TextChanged subscribers are not notified in that case.
+        ' With no grid attached the call throws, and the method returns once the base
+        ' OnTextChanged has run, so TextChanged subscribers are still notified in that case.
         Try
             EditingControlDataGridView.NotifyCurrentCellDirty(True)
         Catch ex As Exception
+            MyBase.OnTextChanged(e)
             Return
         End Try
         MyBase.OnTextChanged(e)
