@@ -347,13 +347,13 @@ Public Property MinimumNum() As Double
         dataColumn.DictionaryText = Me.DictionaryText
         dataColumn.ClinicIndex = Me.ClinicIndex
         dataColumn.DictionaryHotkeyOnly = Me.DictionaryHotkeyOnly
+        ' The clone gets the same List instance, not a copy, so later edits to the list show up in
+        ' both columns.
+        dataColumn.CustomDict = Me.CustomDict
         ' FromDrugStock is copied before DrugStock. Otherwise the DrugStock setter would drop the
         ' stock string on the clone.
         dataColumn.FromDrugStock = Me.FromDrugStock
         dataColumn.DrugStock = Me.DrugStock
-        ' The clone gets the same List instance, not a copy, so later edits to the list show up in
-        ' both columns.
-        dataColumn.CustomDict = Me.CustomDict
         dataColumn.UseGotFocusHaveText = Me.UseGotFocusHaveText
         dataColumn.UseGotFocusNotHaveText = Me.UseGotFocusNotHaveText
         dataColumn.ptCustomLocation = Me.ptCustomLocation
