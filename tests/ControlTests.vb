@@ -265,12 +265,18 @@ Public Class ControlTests
             Assert.StartsWith(strShown.TrimEnd("."c), lbl.Text)
         End Using
         Dim embed As New EmbedPanel
+        Dim started As Process
         Using f = Host(embed)
             Assert.Throws(Of ComponentModel.Win32Exception)(Sub() embed.SetEmbedProcess("no-such-program-xyz"))
             embed.SetEmbedProcess("sleep", "30")
+            started = Process.GetProcessById(CType(Field(embed, "m_process"), Process).Id)
         End Using
         ' The program started in the panel ends with it.
-        Assert.True(CType(Field(embed, "m_process"), Process).WaitForExit(5000), "process ends")
+        Assert.True(started.WaitForExit(5000), "process ends")
+        ' A panel whose program could not start is disposed without error.
+        Dim unstarted As New EmbedPanel
+        Assert.Throws(Of ComponentModel.Win32Exception)(Sub() unstarted.SetEmbedProcess("no-such-program-xyz"))
+        unstarted.Dispose()
         ' A menu item is stacked 2 + index × the height of the item above it.
         Dim strip As New ContextMenuStrip
         Dim items = Enumerable.Range(0, 4).Select(Function(i) New DrararenToolStripMenuItem With {.Text = "项" & i}).ToArray()

@@ -35,7 +35,7 @@ Public Class EmbedPanel
     <DllImport("user32.dll", EntryPoint:="SetWindowLongA", SetLastError:=True)> Private Shared Function SetWindowLong( _
       ByVal hwnd As IntPtr, _
       ByVal nIndex As Integer, _
-      ByVal dwNewLong As Long) As Long
+      ByVal dwNewLong As Integer) As Integer
     End Function
 
     <DllImport("user32.dll", SetLastError:=True)> _
@@ -58,18 +58,31 @@ Public Class EmbedPanel
     ByVal lParam As Long) As Boolean
     End Function
     ''' <summary>
-    ''' Each call starts a new process and replaces the stored process and window handle with the
-    ''' new ones.
+    ''' Each call ends the process started before, starts a new process and replaces the stored
+    ''' process and window handle with the new ones.
     ''' </summary>
     Public Sub SetEmbedProcess(ByVal exeName As String, Optional ByVal args As String = Nothing, Optional ByVal nWaitingMSecond As Integer = 0)
         Try
+            If m_process IsNot Nothing Then
+                If Not m_process.HasExited Then
+                    m_process.Kill()
+                End If
+                m_process.Dispose()
+                m_process = Nothing
+            End If
             m_process = New Process()
             m_process.StartInfo.FileName = exeName
             m_process.StartInfo.Arguments = args
             ' The program starts minimized so its own window stays small until it is moved into
             ' the panel.
             m_process.StartInfo.WindowStyle = ProcessWindowStyle.Minimized
-            m_process.Start()
+            Try
+                m_process.Start()
+            Catch
+                m_process.Dispose()
+                m_process = Nothing
+                Throw
+            End Try
             ' MainWindowHandle is read only after the process reaches input idle, so its window
             ' has had a chance to be created. A program without a graphical interface makes
             ' WaitForInputIdle throw.
@@ -101,8 +114,11 @@ Public Class EmbedPanel
 
     Private Sub EmbedPanel_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ' The started program is ended with the panel so it does not keep running on its own.
-        If Not m_process Is Nothing AndAlso Not m_process.HasExited Then
-            m_process.Kill()
+        If Not m_process Is Nothing Then
+            If Not m_process.HasExited Then
+                m_process.Kill()
+            End If
+            m_process.Dispose()
         End If
     End Sub
 
