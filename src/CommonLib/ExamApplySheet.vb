@@ -80,14 +80,14 @@ Public Class ExamApplySheet
             Dim sOper As String = m_stExamApplyInfo.lstExamItemInfo(i).oIHDPatExamItem.strExamItem & "(" & m_stExamApplyInfo.lstExamItemInfo(i).oIHDPatExamItem.dCosts & "元)"
             ' Line width plus a 10 pixel margin. The panel widens to the widest item and never
             ' narrows.
-            Dim iCurWidth As Integer = CType(e.Graphics.MeasureString(sOper, New Font("SimSun", 12, FontStyle.Bold, GraphicsUnit.Point, CType(134, Byte))).Width, Integer) + 10
+            Dim iCurWidth As Integer = CType(e.Graphics.MeasureString(sOper, m_fontExamItem).Width, Integer) + 10
             If Me.Width < iCurWidth Then Me.Width = iCurWidth
-            ' Every entry is preceded by vbLf and vbCr, so the text always begins with a
+            ' Every entry is preceded by vbCrLf, so the text always begins with a
             ' two-character separator.
-            strExamItems = strExamItems & vbLf & vbCr & sOper
+            strExamItems = strExamItems & vbCrLf & sOper
             dtotalCosts = dtotalCosts + m_stExamApplyInfo.lstExamItemInfo(i).oIHDPatExamItem.dCosts
         Next
-        strExamItems = strExamItems & vbLf & vbCr & "总费用:" & dtotalCosts & "元"
+        strExamItems = strExamItems & vbCrLf & "总费用:" & dtotalCosts & "元"
         ' Drops the separator before the first line. The total line is always appended, so even an
         ' empty list leaves enough characters.
         strExamItems = strExamItems.Substring(2)
