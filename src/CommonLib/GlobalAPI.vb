@@ -30,6 +30,7 @@ Public Class GlobalAPI
         If regkey Is Nothing Then
             Return (False)
         End If
+        regkey.Close()
         Return (True)
     End Function
 
@@ -48,6 +49,7 @@ Public Class GlobalAPI
         regkey.SetValue(AUTOSAVEDIRECTORY, strDirectoryPath, RegistryValueKind.String)
         regkey.SetValue(USEAUTOSAVE, "1", RegistryValueKind.String)
         regkey.SetValue(USEAUTOSAVEDIRECTORY, "1", RegistryValueKind.String)
+        regkey.Close()
 
         ' False covers only the current-user key; a failure writing under LocalMachine throws
         ' instead of returning.
@@ -56,6 +58,7 @@ Public Class GlobalAPI
         regkey.SetValue(AUTOSAVEDIRECTORY, strDirectoryPath, RegistryValueKind.String)
         regkey.SetValue(USEAUTOSAVE, "1", RegistryValueKind.String)
         regkey.SetValue(USEAUTOSAVEDIRECTORY, "1", RegistryValueKind.String)
+        regkey.Close()
 
         Return (True)
     End Function
@@ -68,12 +71,13 @@ Public Class GlobalAPI
    ByRef psfi As SHFILEINFO, _
    ByVal cbfileInfo As Integer, _
    ByVal uFlags As SHGFI) As Integer
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
     Private Structure SHFILEINFO
         Public hIcon As IntPtr ' : icon
         Public iIcon As Integer ' : icoIndex
         Public dwAttributes As Integer ' : SFGAO_ flags
-        <MarshalAs(UnmanagedType.LPStr)> Public szDisplayName As String
-        <MarshalAs(UnmanagedType.LPStr)> Public szTypeName As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> Public szDisplayName As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> Public szTypeName As String
     End Structure
 
     Private Enum SHGFI
@@ -104,7 +108,9 @@ Public Class GlobalAPI
         ' given attributes.
         SHGetFileInfo(strFilename, &H100, fi, System.Runtime.InteropServices.Marshal.SizeOf(fi), lShgfi)
 
-        Return (System.Drawing.Icon.FromHandle(fi.hIcon))
+        Dim ico As Icon = DirectCast(System.Drawing.Icon.FromHandle(fi.hIcon).Clone(), Icon)
+        DestroyIcon(fi.hIcon)
+        Return (ico)
     End Function
 
 End Class

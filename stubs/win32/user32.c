@@ -14,6 +14,7 @@ int64_t SetParent(void *hWndChild, void *hWndNewParent) { return 0; }
 int64_t GetWindowLongA(void *hwnd, int32_t nIndex) { return 0; }
 int32_t SetWindowLongA(void *hwnd, int32_t nIndex, int32_t dwNewLong) { return 0; }
 int64_t SetWindowPos(void *hwnd, int64_t after, int64_t x, int64_t y, int64_t cx, int64_t cy, int64_t flags) { return 0; }
+int32_t DestroyIcon(void *hIcon) { return 1; }
 int32_t MoveWindow(void *hwnd, int32_t x, int32_t y, int32_t cx, int32_t cy, int32_t repaint) { return 0; }
 int32_t PostMessageA(void *hwnd, uint32_t msg, int64_t wParam, int64_t lParam) { return 0; }
 
