@@ -110,6 +110,10 @@ Public Class ServerHelperTests
         GlobalType.IHDObject.clsPatientInfoAdmin.GetInPatBasicInfo("", New IHDInPatQry With {.strPatientID = "P006"}, info)
         Assert.Equal(IHDEnumPatientStatus.病危, info.ePatCondition)
         Assert.Equal(IHDEnumNursingClass.特级护理, info.eNursingClass)
+        ' The Roman-numeral spelling of a level is written too.
+        Assert.True(GlobalFunc.UpdatePatIllStatusAndNurseLevel(Nothing, "P006", "", "Ⅱ级护理"))
+        GlobalType.IHDObject.clsPatientInfoAdmin.GetInPatBasicInfo("", New IHDInPatQry With {.strPatientID = "P006"}, info)
+        Assert.Equal(IHDEnumNursingClass.二级护理, info.eNursingClass)
         ' Unknown spellings leave both as they were; nothing to change returns False.
         Assert.True(GlobalFunc.UpdatePatIllStatusAndNurseLevel(Nothing, "P006", "危重", "四级"))
         GlobalType.IHDObject.clsPatientInfoAdmin.GetInPatBasicInfo("", New IHDInPatQry With {.strPatientID = "P006"}, info)

@@ -1233,13 +1233,13 @@ Public Module GlobalFunc
                 ' Only these spellings change the nursing class here. Any other text leaves it
                 ' unchanged.
                 Select Case strNurseLevel
-                    Case "特别护理", "特护"
+                    Case "特别护理", "特级护理", "特殊护理", "特护"
                         clsInPatBasicInfo.eNursingClass = IHDEnumNursingClass.特级护理
-                    Case "一级护理"
+                    Case "一级护理", "Ⅰ级护理"
                         clsInPatBasicInfo.eNursingClass = IHDEnumNursingClass.一级护理
-                    Case "二级护理"
+                    Case "二级护理", "Ⅱ级护理"
                         clsInPatBasicInfo.eNursingClass = IHDEnumNursingClass.二级护理
-                    Case "三级护理"
+                    Case "三级护理", "Ⅲ级护理"
                         clsInPatBasicInfo.eNursingClass = IHDEnumNursingClass.三级护理
                 End Select
                 Select Case strIllStatus
@@ -2571,7 +2571,7 @@ Public Module GlobalFunc
     Public Sub ExportExcel(ByVal dgv As DataGridView)
         Dim strOriginalFileName As String = String.Empty
         Dim strFilePath As String = String.Empty
-        Dim fstrmOriginal As System.IO.FileStream
+        Dim fstrmOriginal As System.IO.FileStream = Nothing
         Dim stWriter As System.IO.StreamWriter
         Dim strLine As String
         Dim i, j As Integer
@@ -2615,7 +2615,11 @@ Public Module GlobalFunc
 
                     For j = 0 To dgv.ColumnCount - 1
 
-                        strTmp1 = dgv.Rows(i).Cells(j).Value
+                        If IsDBNull(dgv.Rows(i).Cells(j).Value) Then
+                            strTmp1 = String.Empty
+                        Else
+                            strTmp1 = dgv.Rows(i).Cells(j).Value
+                        End If
                         stWriter.Write(strTmp1 + vbTab)
                     Next
                     stWriter.Write(vbLf)
@@ -2623,6 +2627,7 @@ Public Module GlobalFunc
                 stWriter.Close()
                 fstrmOriginal.Close()
             Catch ex As Exception
+                If fstrmOriginal IsNot Nothing Then fstrmOriginal.Close()
                 GlobalFunc.MeDNAMsgBox("该文件正在使用，请关闭文件再保存！")
             End Try
         End If
