@@ -1991,6 +1991,7 @@ Public Module GlobalType
             oPresc.FirmId = Me.FirmId
             oPresc.Quantity = Me.Quantity
             oPresc.PackageUnits = Me.PackageUnits
+            oPresc.AmountPerPackage = Me.AmountPerPackage
             oPresc.PackageSpec = Me.PackageSpec
             oPresc.Dosage = Me.Dosage
             oPresc.DosageUnits = Me.DosageUnits
