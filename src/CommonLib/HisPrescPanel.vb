@@ -445,11 +445,11 @@ Public Class HisPrescPanel
     ''' <summary>
     ''' Strips leading digits one character at a time, but always keeps the last character, so "10片"
     ''' becomes "片" and "12" becomes "2". It stops at the first character Convert.ToInt16 cannot
-    ''' parse. A Nothing unit throws before the Try.
+    ''' parse. A Nothing unit is returned as it is.
     ''' </summary>
     Private Function FormatUnit(ByVal strUnit As String) As String
 
-        While strUnit.Length > 1
+        While strUnit IsNot Nothing AndAlso strUnit.Length > 1
             Try
                 Convert.ToInt16(strUnit.Substring(0, 1))
                 strUnit = strUnit.Substring(1)
