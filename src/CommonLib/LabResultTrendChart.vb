@@ -266,14 +266,17 @@ Public Class LabResultTrendChart
             Return ret
         End If
 
-        If Me.m_lstVerticalScale.Count = i OrElse _
-        Me.m_lstVerticalScale(i).dRecord = Me.m_lstVerticalScale(i - 1).dRecord Then
-            ' A value equal to the top entry, or an interval of zero width, maps to the vertical
-            ' middle.
+        Dim dYAxisOffset As Integer = 6
+        ' A value equal to the top entry maps to the top scale line.
+        If Me.m_lstVerticalScale.Count = i Then
+            Return dYAxisOffset + m_lstVerticalScale(i - 1).ptPosition.Y
+        End If
+
+        If Me.m_lstVerticalScale(i).dRecord = Me.m_lstVerticalScale(i - 1).dRecord Then
+            ' An interval of zero width maps to the vertical middle.
             Return PictureBox1.Size.Height * 0.05 + 0.5 * PictureBox1.Size.Height * 0.85
         End If
 
-        Dim dYAxisOffset As Integer = 6
         ' Linear interpolation between entries i-1 and i. For example, (10, y200) and (20, y100)
         ' with value 15 gives 6 + 100 + 5 * 100 / 10 = 156.
         Return dYAxisOffset + m_lstVerticalScale(i).ptPosition.Y + _
