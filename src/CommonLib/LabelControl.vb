@@ -17,8 +17,9 @@ Public Class LabelControl
             Return m_strText
         End Get
         Set(ByVal value As String)
-            ' Setting Text does not repaint; the label picks up the new value at its next Paint.
+            ' Setting Text repaints the label, which picks up the new value in its Paint.
             m_strText = value
+            lblText.Invalidate()
         End Set
     End Property
 
@@ -68,6 +69,10 @@ Public Class LabelControl
     Private Sub lblText_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblText.Click
         ' The sender is this control, not the inner label.
         RaiseEvent ControlClick(Me, e)
+    End Sub
+
+    Private Sub LabelControl_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        m_tpTip.Dispose()
     End Sub
 
 #End Region
