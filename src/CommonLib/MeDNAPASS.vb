@@ -405,17 +405,17 @@ Namespace CommonLib
                         strFrequency = stRecipeInfo.nFreq_Counter.ToString & "/" & stRecipeInfo.nFreq_Interval.ToString
                     Case "小时"
                         ' Over a day, Int truncates to whole days: once every 48 hours gives
-                        ' "1/2", and once every 36 hours gives "1/1". The counter scales both
-                        ' sides, so twice every 48 hours gives "2/4".
+                        ' "1/2", and once every 36 hours gives "1/1". Only the times side carries
+                        ' the counter, so twice every 48 hours gives "2/2".
                         If stRecipeInfo.nFreq_Interval > 24 Then
                             strFrequency = stRecipeInfo.nFreq_Counter.ToString & "/" & _
-                                (Int(stRecipeInfo.nFreq_Interval / 24) * stRecipeInfo.nFreq_Counter).ToString
+                                Int(stRecipeInfo.nFreq_Interval / 24).ToString
                         ElseIf stRecipeInfo.nFreq_Interval <> 0 Then
                             ' Up to a day, doses per day are truncated: once every 8 hours gives
                             ' "3/1", and once every 5 hours gives "4/1". Twice every 8 hours gives
-                            ' "6/2".
+                            ' "6/1".
                             strFrequency = (Int(24 / stRecipeInfo.nFreq_Interval) * stRecipeInfo.nFreq_Counter).ToString & "/" & _
-                                    stRecipeInfo.nFreq_Counter.ToString
+                                    "1"
                         End If
 
                     Case "分钟"
@@ -423,7 +423,7 @@ Namespace CommonLib
                             ' There are 1440 minutes per day: once every 30 minutes gives "48/1",
                             ' and once every 7 minutes gives "205/1" after truncation.
                             strFrequency = (Int(1440 / stRecipeInfo.nFreq_Interval) * stRecipeInfo.nFreq_Counter).ToString & "/" & _
-                                stRecipeInfo.nFreq_Counter.ToString
+                                "1"
                         End If
 
                 End Select
