@@ -343,7 +343,12 @@ Public Class OrderDisplayControl
         For i As Integer = 0 To nShowCount - 1
             m_clsListTimeLineRender(i).Draw(g)
         Next
+        g.Dispose()
+        Dim oldImage As Image = Me.Image
         Me.Image = bitmap
+        If oldImage IsNot Nothing Then
+            oldImage.Dispose()
+        End If
     End Sub
 
     ''' <summary>
@@ -810,7 +815,7 @@ Public Class OrderDisplayControl
                 End If
             End If
         End If
-        If clsTimeSegment.EndTime Is Nothing Then
+        If clsTimeSegment.EndTime Is Nothing OrElse clsTimeSegment.EndTime.Value = Nothing Then
             '没有停止时间，还在执行时间
             clsTimeSegmentRender = New ArrowTimeSegmentRender
             Return clsTimeSegmentRender
@@ -872,20 +877,20 @@ Public Class OrderDisplayControl
                 nEndX = Me.LastDateXEndPosition
             Else
                 '无时间条件情况下，判断停止时间是否显示期内，如果不是，取的停止时间为最后一点
-                If clsTimeSegment.EndTime.Value > Me.ShowDateList(ShowDateList.Count - 1).AddDays(1) Then
+                If clsTimeSegment.EndTime.Value >= Me.ShowDateList(ShowDateList.Count - 1).AddDays(1) Then
                     nEndX = Me.LastDateXEndPosition
                 Else
                     nEndX = Me.CalculateX(clsTimeSegment.EndTime.Value)
                 End If
             End If
         Else
-            If clsTimeSegment.EndTime Is Nothing Then
+            If clsTimeSegment.EndTime Is Nothing OrElse clsTimeSegment.EndTime.Value = Nothing Then
                 '没有停止时间，计算至当前时间
                 nEndX = Me.CalculateX(Me.m_dtSystemDateTime.Value)
             Else
                 If clsTimeSegment.EndTime.Value > Me.m_dtSystemDateTime.Value Then
                     '判断停止时间是否显示期内，如果不是，取的停止时间为最后一点
-                    If clsTimeSegment.EndTime.Value > Me.ShowDateList(ShowDateList.Count - 1).AddDays(1) Then
+                    If clsTimeSegment.EndTime.Value >= Me.ShowDateList(ShowDateList.Count - 1).AddDays(1) Then
                         nEndX = Me.LastDateXEndPosition
                     Else
                         nEndX = Me.CalculateX(clsTimeSegment.EndTime.Value)
@@ -916,7 +921,12 @@ Public Class OrderDisplayControl
         Dim bitmap As New Bitmap(Me.Width, Me.Height, Imaging.PixelFormat.Format32bppArgb)
         Dim g As Graphics = Graphics.FromImage(bitmap)
         g.Clear(Me.BackColor)
+        g.Dispose()
+        Dim oldImage As Image = Me.Image
         Me.Image = bitmap
+        If oldImage IsNot Nothing Then
+            oldImage.Dispose()
+        End If
     End Sub
 #End Region
 
@@ -1412,8 +1422,7 @@ Public Class OrderDisplayControl
             Dim strDisplayText As String = Nothing
             Dim size As New SizeF
             Dim availableSize As New SizeF(2000, 2000)
-            Dim bitmap As New Bitmap(1000, 100)
-            Dim g As Graphics = Graphics.FromImage(bitmap)
+            Using bitmap As New Bitmap(1000, 100), g As Graphics = Graphics.FromImage(bitmap)
             strDisplayText = Me.Text
             size = g.MeasureString(strDisplayText, Me.TextFont, availableSize)
             ' A name wider than LeftRegionWidth - 2 is cut two characters at a time until it fits
@@ -1428,6 +1437,7 @@ Public Class OrderDisplayControl
                 Return strDisplayText + "..."
             End If
             Return strDisplayText
+            End Using
 
         End Function
 
@@ -1510,12 +1520,16 @@ Public Class OrderDisplayControl
 
             ''写出左侧医嘱的名称
             Dim point As System.Drawing.Point = TimeLineRender.GetTextPosition(New Rectangle(CInt(Me.Location.X), CInt(Me.Location.Y), CInt(Me.LeftRegionWidth), CInt(Me.Height)), g, Me.m_strDisplayText, Me.TextFont, ContentAlignment.MiddleCenter)
-            g.DrawString(Me.m_strDisplayText, Me.TextFont, New SolidBrush(Me.TextColor), CSng(point.X), CSng(point.Y))
+            Using brushText As New SolidBrush(Me.TextColor)
+                g.DrawString(Me.m_strDisplayText, Me.TextFont, brushText, CSng(point.X), CSng(point.Y))
+            End Using
             ''写出每一个Sgment的内容
             For Each clsTsRender As TimeSegmentRender In Me.TimeSegmentRenderList
                 clsTsRender.Draw(g)
             Next
-            g.DrawLine(New Pen(Me.SplitterColor, 1), New PointF(Me.Location.X + Me.LeftRegionWidth, Me.Location.Y), New PointF(Me.Location.X + Me.LeftRegionWidth, Me.Location.Y + Me.Height))
+            Using penSplitter As New Pen(Me.SplitterColor, 1)
+                g.DrawLine(penSplitter, New PointF(Me.Location.X + Me.LeftRegionWidth, Me.Location.Y), New PointF(Me.Location.X + Me.LeftRegionWidth, Me.Location.Y + Me.Height))
+            End Using
         End Sub
 
         Public Function Intersect(ByVal ptMouse As System.Drawing.PointF) As Boolean Implements IOrderDraw.Intersect
