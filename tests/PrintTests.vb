@@ -35,6 +35,8 @@ Public Class PrintTests
         Assert.Contains("科室费用", strText)
         Assert.Contains("C0", strText)
         Assert.Contains("345.5", strText)
+        ' A report without rows still prints.
+        Assert.Contains("科室费用", PrintedText(New PrintDeptCosts, "科室费用", 11))
     End Sub
 
     <Fact>

@@ -155,6 +155,7 @@ Public Class PrintDeptCosts
         ptSource.Y += Me.clsColumnHeads.ftFont.Height * nMaxRowNumber + Me.clsColumnHeads.nDistance
         ptDest.Y = ptSource.Y
         ev.Graphics.DrawLine(Pens.Black, ptSource, ptDest)
+        penGrid.Dispose()
     End Sub
 
     ''' <summary>
@@ -197,6 +198,7 @@ Public Class PrintDeptCosts
                     ptDest2.X = ptPrintStartPos.X + szPrintSize.Width
                     ptDest2.Y = ptSource2.Y
                     ev.Graphics.DrawLine(penLine, ptSource2, ptDest2)
+                    penLine.Dispose()
 
                     ' If m_strCreator is Nothing, VB's & treats it as an empty string, so no
                     ' exception is thrown.
@@ -207,6 +209,7 @@ Public Class PrintDeptCosts
                     ptText.X = Me.ptPrintStartPos.X + 1
                     ptText.Y = ptSource2.Y + 5
                     ev.Graphics.DrawString(strTotal, fontTotal, Brushes.Black, ptText)
+                    fontTotal.Dispose()
 
                 End If
             End If
@@ -246,7 +249,7 @@ Public Class PrintDeptCosts
         Next
         ' Blank rows are always inserted before the last row, so the last data row stays last. For
         ' example, 80 rows become 81 and the blank becomes index 79.
-        If dtPrint.Rows.Count Mod 40 = 0 Then
+        If dtPrint.Rows.Count > 0 AndAlso dtPrint.Rows.Count Mod 40 = 0 Then
             drTemp = dtPrint.NewRow
             drTemp(0) = Space(6)
             dtPrint.Rows.InsertAt(drTemp, dtPrint.Rows.Count - 1)
