@@ -93,6 +93,7 @@ Public Class PrintExecuteSheet
             ' Without the grid, only the top rule is drawn.
             ev.Graphics.DrawLine(myPen, ptCenter, ptEndPos)
         End If
+        myPen.Dispose()
     End Sub
 
     Protected Overrides Function PrintRecord(ByVal drPrintRow As DataRow, ByVal ev As System.Drawing.Printing.PrintPageEventArgs, ByRef nPrintedRowCount As Integer, Optional ByVal clsPrintLocation As PrintType.PrintLocation = Nothing) As Boolean
@@ -373,6 +374,7 @@ Public Class PrintExecuteSheet
 
                 End Select
 
+                signPen.Dispose()
                 '解决打印完一行后，跳转行的bug
                 m_ePreSignType = eSignalType
             End If
@@ -418,6 +420,7 @@ Public Class PrintExecuteSheet
 
             End If
 
+            myPen.Dispose()
 
         End If
 
