@@ -237,6 +237,7 @@ Public Class PrintFlowFlatistic
         ptEndPos.Y = ptStartPos.Y
 
         ev.Graphics.DrawLine(penSeperateLine, ptStartPos, ptEndPos)
+        penSeperateLine.Dispose()
     End Sub
 
     Protected Overrides Function PrintRecord(ByVal drPrintRow As System.Data.DataRow, _
@@ -292,6 +293,7 @@ Public Class PrintFlowFlatistic
                 '清空记录行内容，在正常打印一行记录之后。
                 drPrintRow(nColumn) = Space(6)
             Next
+            If nRecordIndex = 0 Then ftMemberFont.Dispose()
         End If
 
 
@@ -324,6 +326,7 @@ Public Class PrintFlowFlatistic
                 ptRePrintStartPos.X += Me.szPrintSize.Width * Me.clsListColumnStyle(nColumn).sWidth
             Next
             ev.Graphics.DrawString("取消危重病人列表", ftMemberFont, Brushes.Black, ptRePrintStartPos)
+            ftMemberFont.Dispose()
         End If
 
         ' Same pattern for the transfer section, drawn into the last blank row before its header.
@@ -340,6 +343,7 @@ Public Class PrintFlowFlatistic
                 ptRePrintStartPos.X += Me.szPrintSize.Width * Me.clsListColumnStyle(nColumn).sWidth
             Next
             ev.Graphics.DrawString("出 科 病 人 列 表", ftMemberFont, Brushes.Black, ptRePrintStartPos)
+            ftMemberFont.Dispose()
         End If
 
         ' Header rows of both sections: all eight labels are drawn underlined at plain column
@@ -355,6 +359,7 @@ Public Class PrintFlowFlatistic
                 ptRePrintStartPos.X += Me.szPrintSize.Width * Me.clsListColumnStyle(nColumn).sWidth
                 drPrintRow(nColumn) = Space(6)
             Next
+            ftMemberFont.Dispose()
         End If
 
         ' From record 7 up to nStartRow, column 6 spans its own width plus column 7's. This gives
