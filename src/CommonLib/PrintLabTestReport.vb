@@ -164,6 +164,9 @@ Public Class PrintLabTestReport
                     Me.m_nPageReports = 0
                     Me.nPrintedRowNumber = Me.nRowCountPerPage
                     Me.ptPrintStartPos = New PointF(ptPrintStartPos.X, ptPrintStartPos.Y + (ftFont.Height + sRowDistance) * ((Me.nRowCountPerPage) - (Me.nPrintedRowNumber)))
+                    fontTitle.Dispose()
+                    fontRegularBold.Dispose()
+                    font.Dispose()
                     Return MyBase.PrintRecord(drPrintRow, ev, nPrintedRowCount, Nothing)
                 ElseIf (Me.m_nPageReports > 1) Then
                     ptCurrent.Y = ptCurrent.Y + (Me.ftFont.Height + Me.sRowDistance)
@@ -274,6 +277,9 @@ Public Class PrintLabTestReport
             End If
         End If
 
+        fontTitle.Dispose()
+        fontRegularBold.Dispose()
+        font.Dispose()
         ' Every record, with or without a header, is printed by the base class.
         bRtn = MyBase.PrintRecord(drPrintRow, ev, nPrintedRowCount, Nothing)
         Return bRtn
