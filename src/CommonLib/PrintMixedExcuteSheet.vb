@@ -64,6 +64,7 @@ Namespace CommonLib
                     ev.Graphics.DrawLine(Pens.Black, pt1Point, pt2Point)
                 End If
             Next
+            bdPen.Dispose()
         End Sub
 
         ''' <summary>
@@ -162,6 +163,7 @@ Namespace CommonLib
                     ev.Graphics.DrawLine(Pens.Black, pt2Point, pt1Point)
                 End If
             Next
+            bdPen.Dispose()
             ' This closing rule sits below the unused rows of the page. With 30 rows per page, 25
             ' printed and a row pitch of 20, it lies 100 plus sRowDistance below the last row. On
             ' a full page it is just sRowDistance below.
