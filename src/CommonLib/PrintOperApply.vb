@@ -159,6 +159,7 @@ Namespace CommonLib
                 End If
 
                 ev.Graphics.DrawString(strTemp, ft2Font, Brushes.Black, pt1FPoint)
+                ft2Font.Dispose()
             End If
         End Sub
 
