@@ -374,6 +374,7 @@ Public Class PrintOrderBook
             ptStart.Y = ptEnd.Y
             ev.Graphics.DrawLine(pn, ptStart, ptEnd)
         End If
+        pn.Dispose()
         ' The sign chosen here decides the next record's sign. If the TopSign was dropped below,
         ' NoSign is stored instead.
         m_ePreSignType = eSignType
@@ -515,7 +516,7 @@ Public Class PrintOrderBook
     End Sub
 
     ''' <summary>
-    ''' Restores time, patient, bed, column 3 and checker for the page's first record, so a page
+    ''' Restores time, patient, bed, column 3, doctor and checker for the page's first record, so a page
     ''' never starts with blank group cells. When the record crossed the page, the next record is
     ''' used. An index past the end leaves drRow unchanged.
     ''' </summary>
@@ -537,6 +538,9 @@ Public Class PrintOrderBook
             drRow(1) = dtDataSource.Rows(nIndex)(3).ToString()
             drRow(2) = dtDataSource.Rows(nIndex)(4)
             drRow(3) = dtDataSource.Rows(nIndex)(5)
+            '创建医生
+            drRow(9) = dtDataSource.Rows(nIndex)(8)
+            drRow(10) = dtDataSource.Rows(nIndex)(9)
             '核对者
             drRow(11) = dtDataSource.Rows(nIndex)(10)
         End If
