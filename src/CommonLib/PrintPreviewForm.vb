@@ -304,8 +304,8 @@ Public Class PrintPreviewForm
         locPoint = New Point
         ' Show takes screen coordinates. The menu opens below the tool strip, 125 pixels in from
         ' its left edge.
-        locPoint.X = Me.Location.X + Me.toolStrip.Location.X + 125
-        locPoint.Y = Me.Location.Y + Me.toolStrip.Location.Y + Me.toolStrip.Height
+        locPoint.X = Me.toolStrip.PointToScreen(Point.Empty).X + 125
+        locPoint.Y = Me.toolStrip.PointToScreen(Point.Empty).Y + Me.toolStrip.Height
         Me.contextMenuPage.Show(locPoint)
 
     End Sub
