@@ -48,6 +48,7 @@ Public Class PrintRecordSheet
         Me.m_bPrintSomePages = False
 
         Me.m_ePreSignType = PrintType.Enum_SignType.NoSign
+        Me.m_bIsNeedPrintFirstRecord = False
     End Sub
 
     ''' <summary>
@@ -457,7 +458,7 @@ Public Class PrintRecordSheet
         Next
 
         ptSignStart.Y = Me.ptPrintStartPos.Y - nPrintedRowNumber * (Me.ftFont.Height + Me.sRowDistance)
-        Dim penSign As System.Drawing.Pen = New Pen(System.Drawing.Color.Black, 2)
+        Using penSign As System.Drawing.Pen = New Pen(System.Drawing.Color.Black, 2)
         While True
 
             Select Case ePrintSignType
@@ -629,6 +630,7 @@ Public Class PrintRecordSheet
             m_ePreSignType = ePrintSignType
             Exit While
         End While
+        End Using
     End Sub
 
     Protected Overloads Overrides Sub InitPrintData()
