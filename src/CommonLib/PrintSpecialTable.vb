@@ -11,6 +11,7 @@ Public Class PrintSpecialTable
     Private m_eContinuePrintType As PrintType.Enum_ContinuePrintType
     Private m_nContinuePrintPageNumber As Integer
     Private m_nContinuePrintLineNumber As Integer
+    Private m_nContinuePrintLineNumberSet As Integer
     Private m_bPrintSomePages As Boolean = False
     Private m_clsListRecordLocation As New List(Of PrintType.PrintLocation) '记录打印的记录的位置信息,目前只有住院医嘱使用
     Private m_clsListContinueInfoLocation As New List(Of PrintType.RecurPrintLocation) '记录打印的继续单信息的位置信息,目前只有住院医嘱使用
@@ -94,6 +95,7 @@ Public Class PrintSpecialTable
         m_eContinuePrintType = eContinuePrintType
         m_nContinuePrintPageNumber = nPageNumber
         m_nContinuePrintLineNumber = nLineNumber
+        m_nContinuePrintLineNumberSet = nLineNumber
 
         MyBase.nStartPageNumber = nPageNumber
         MyBase.nStartPrintPage = nTempStartPrintPage
@@ -154,7 +156,7 @@ Public Class PrintSpecialTable
     Protected Overrides Sub InitPrint()
         MyBase.InitPrint()
 
-        If nStartPrintLine > nRowCountPerPage Then m_nContinuePrintLineNumber -= Int(nStartPrintLine Mod nRowCountPerPage) + Int((nStartPrintLine \ nRowCountPerPage - 1) * nRowCountPerPage)
+        If nStartPrintLine > nRowCountPerPage Then m_nContinuePrintLineNumber = m_nContinuePrintLineNumberSet - (Int(nStartPrintLine Mod nRowCountPerPage) + Int((nStartPrintLine \ nRowCountPerPage - 1) * nRowCountPerPage))
         ' A continuation page wins over the first stored page of a page range, which in turn wins
         ' over nStartPageNumber.
         If m_bContinuePrint Then
