@@ -77,9 +77,11 @@ Public Class ReportPrintForm
     ''' <returns>0-正常 其他-异常</returns>
     ''' <remarks></remarks>
     Public Function Print(ByVal strXMLAbsolutePath As String, ByVal strXSLAbsolutePath As String) As Integer
-        ' Either file missing returns 6890 before the control is used, and LastError stays
-        ' unchanged.
+        ' Either file missing returns 6890 before the control is used, with LastError describing
+        ' the missing file.
+        m_strLastError = String.Empty
         If Not System.IO.File.Exists(strXMLAbsolutePath) OrElse Not System.IO.File.Exists(strXSLAbsolutePath) Then
+            m_strLastError = "XML或XSL文件不存在"
             Return 6890
         End If
 
@@ -87,19 +89,22 @@ Public Class ReportPrintForm
             ' The steps run in order: open, show, print. Each stops at its first failure with its
             ' own code, 6881 for open, 6883 for show and 6884 for print.
             If 0 <> m_oXMLReportOCX.OpenReport(strXMLAbsolutePath, strXSLAbsolutePath) Then
+                m_strLastError = "打开报告失败"
                 Return 6881
             End If
             If 0 <> m_oXMLReportOCX.ShowReport() Then
+                m_strLastError = "显示报告失败"
                 Return 6883
             End If
             ' Only a return of 1 counts as a print failure. Any other value from Print(0) falls
             ' through to 0.
             If 1 = m_oXMLReportOCX.Print(0) Then
+                m_strLastError = "打印报告失败"
                 Return 6884
             End If
         Catch exp As Exception
-            ' LastError is set only here and never cleared, so after a later success it still
-            ' holds this message.
+            ' LastError is cleared at the start of each call, so after a later success it is
+            ' empty.
             m_strLastError = exp.Message
             Return 6882
         End Try
