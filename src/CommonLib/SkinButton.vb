@@ -207,7 +207,9 @@ Namespace CommonLib
 
             ' The control's Region is reset on every paint to the rounded body plus the outer
             ' frame. Anything outside these paths is clipped.
-            Dim rgn As New Region(GetPath(rect, 6))
+            Dim bodyPath As GraphicsPath = GetPath(rect, 6)
+            Dim rgn As New Region(bodyPath)
+            bodyPath.Dispose()
             rgn.Union(gp2)
             Me.Region = rgn
 
@@ -222,7 +224,9 @@ Namespace CommonLib
             End If
 
             '文字内容绘画
-            Dim fRectText As RectangleF = GetPath(rect, 6).GetBounds()
+            Dim textPath As GraphicsPath = GetPath(rect, 6)
+            Dim fRectText As RectangleF = textPath.GetBounds()
+            textPath.Dispose()
             ' The text box is 4 pixels taller than the button path and is centred both ways.
             Dim rectText As Rectangle = New Rectangle(CInt(fRectText.X), CInt(fRectText.Y), CInt(fRectText.Width), CInt(fRectText.Height + 4))
             Dim fRectText1 As RectangleF = rectText
@@ -263,9 +267,9 @@ Namespace CommonLib
                 End If
 
             Else
-                ' For disabled text, a white copy is drawn one pixel down and right, then the grey
-                ' text is drawn over it, giving the embossed look.
-                Dim sForTextBrush As New SolidBrush(Color.FromArgb(172, 168, 153))
+                ' For disabled text, a white copy is drawn one pixel down and right, then the
+                ' text in DisabledColor is drawn over it, giving the embossed look.
+                Dim sForTextBrush As New SolidBrush(Me.DisabledColor)
                 Dim booForTextBrush As New SolidBrush(Color.FromArgb(255, 255, 255))
 
                 Dim rectText2 As Rectangle = New Rectangle(CInt(fRectText.X) + 1, CInt(fRectText.Y) + 1, CInt(fRectText.Width), CInt(fRectText.Height + 4))
@@ -324,6 +328,18 @@ Namespace CommonLib
 
             If linearBrush2 IsNot Nothing Then
                 linearBrush2.Dispose()
+            End If
+
+            If pathGraintBrush IsNot Nothing Then
+                pathGraintBrush.Dispose()
+            End If
+
+            If gp2 IsNot Nothing Then
+                gp2.Dispose()
+            End If
+
+            If StrF IsNot Nothing Then
+                StrF.Dispose()
             End If
         End Sub
 
@@ -398,8 +414,10 @@ Namespace CommonLib
             blnFoucs = True
             ' The control repaints at once on a Graphics from CreateGraphics instead of queuing
             ' Invalidate, so the focus frame changes straight away.
-            Dim args As PaintEventArgs = New PaintEventArgs(CreateGraphics, ClientRectangle)
-            Me.OnPaint(args)
+            Using gr As Graphics = CreateGraphics()
+                Dim args As PaintEventArgs = New PaintEventArgs(gr, ClientRectangle)
+                Me.OnPaint(args)
+            End Using
             MyBase.OnGotFocus(e)
         End Sub
 
@@ -408,8 +426,10 @@ Namespace CommonLib
         ''' </summary>
         Protected Overrides Sub OnLostFocus(ByVal e As EventArgs)
             blnFoucs = False
-            Dim args As PaintEventArgs = New PaintEventArgs(CreateGraphics, ClientRectangle)
-            Me.OnPaint(args)
+            Using gr As Graphics = CreateGraphics()
+                Dim args As PaintEventArgs = New PaintEventArgs(gr, ClientRectangle)
+                Me.OnPaint(args)
+            End Using
             MyBase.OnLostFocus(e)
         End Sub
     End Class
