@@ -15,8 +15,10 @@ Public Class ControlTests
             Dim bar As VicoLib.VicoProgressBar = Field(frm, "psb_StartUpInfo")
             Assert.Equal(30, bar.Value)
             Assert.Equal("正在进行初始化，请稍候...", CType(Field(frm, "lbl_StartUpInfo"), Label).Text)
-            ' The timer then creeps one percent per 200 ms towards the target.
-            Threading.Thread.Sleep(700)
+            ' The timer then creeps one percent per 200 ms towards the target, on the form's thread.
+            For i = 1 To 7
+                Pump()
+            Next
             Assert.InRange(bar.Value, 31, 60)
             Dim bPausedDuringBox As Boolean
             VicoLib.VicoMessageBox.bShowMessageBox = True

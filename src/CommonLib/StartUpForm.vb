@@ -15,6 +15,11 @@ Public Partial Class StartUpForm
         End Get
         Set(ByVal oValue As GlobalType.Structure_StartUpStatusInfo)
 
+            If (Me.InvokeRequired = True) Then
+                Me.Invoke(New System.Action(Of GlobalType.Structure_StartUpStatusInfo)(Sub(v) Me.StatusInfo = v), New Object() {oValue})
+                Exit Property
+            End If
+
             ' 为保证滚动条始终向前滚动，才换文件，强制到预设的最大值
             If (Me.psb_StartUpInfo.Value < Me.StatusInfo.CurMaxPercent) Then
 
@@ -86,6 +91,7 @@ Public Partial Class StartUpForm
         ' The bar gains one percent per 200 ms tick, so going from 0 to 100 takes at least 100 ×
         ' 0.2 s = 20 s.
         Me.timer_StartUpForm.Interval = 200.0
+        Me.timer_StartUpForm.SynchronizingObject = Me
         Me.timer_StartUpForm.Start()
 
     End Sub ' StartUpForm_Load()
@@ -102,8 +108,8 @@ Public Partial Class StartUpForm
 
 
     ''' <summary>
-    ''' No SynchronizingObject is set, so this handler runs on a thread-pool thread, not the UI
-    ''' thread.
+    ''' SynchronizingObject is set to the form, so this handler runs on the UI thread, not a
+    ''' thread-pool thread.
     ''' </summary>
     Private Sub timer_StartUpForm_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles timer_StartUpForm.Elapsed
 
@@ -116,16 +122,12 @@ Public Partial Class StartUpForm
             ' 自动加1
             Me.psb_StartUpInfo.Value += 1
 
-            ' The cross-thread check is switched off only around each Update call. Any exception
+            ' Each Update call runs on the UI thread. Any exception
             ' is swallowed, so a failed repaint just skips a frame.
             Try
-                Control.CheckForIllegalCrossThreadCalls = False
                 Me.Update()
-                Control.CheckForIllegalCrossThreadCalls = True
 
-                Control.CheckForIllegalCrossThreadCalls = False
                 Me.psb_StartUpInfo.Update()
-                Control.CheckForIllegalCrossThreadCalls = True
             Catch oEx As Exception
 
             End Try
