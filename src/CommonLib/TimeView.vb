@@ -65,15 +65,17 @@ Public Class TimeView
 
         ' Label i goes in column i whatever ColNum is, so labels past ColNum fall beyond the last
         ' line.
+        Using labelFont As New Font("SimSun", 10.5F)
         For i = 0 To TimeArray.Length - 1
             ' One-digit labels move 3 px left of the column centre and two-digit labels 6 px. With
             ' 15 px columns, "4" starts at x 4 and "12" at x 31.
             If TimeArray(i).ToString.Length = 1 Then
-                g.DrawString(TimeArray(i).ToString, New Font("SimSun", 10.5F), Drawing.Brushes.Black, CSng((nColumnWidth \ 2 - 3 + nColumnWidth * i)), CSng(Me.Height / 6))
+                g.DrawString(TimeArray(i).ToString, labelFont, Drawing.Brushes.Black, CSng((nColumnWidth \ 2 - 3 + nColumnWidth * i)), CSng(Me.Height / 6))
             Else
-                g.DrawString(TimeArray(i).ToString, New Font("SimSun", 10.5F), Drawing.Brushes.Black, CSng((nColumnWidth \ 2 - 6 + nColumnWidth * i)), CSng(Me.Height / 6))
+                g.DrawString(TimeArray(i).ToString, labelFont, Drawing.Brushes.Black, CSng((nColumnWidth \ 2 - 6 + nColumnWidth * i)), CSng(Me.Height / 6))
             End If
         Next i
+        End Using
     End Sub
 
     Public Sub New()
