@@ -172,6 +172,7 @@ Public Class TrendChart
             If i = 5 Then
                 Dim penMiddleLine As New Pen(m_colorMiddleLine)
                 g.DrawLine(penMiddleLine, 0, iSpaceheight * i, nWidth, iSpaceheight * i)
+                penMiddleLine.Dispose()
             Else
                 g.DrawLine(Pens.Silver, 0, iSpaceheight * i, nWidth, iSpaceheight * i)
             End If
@@ -208,8 +209,12 @@ Public Class TrendChart
                 If element.EleTemperatureType IsNot Nothing Then
                     Me.DrawTemperatureGraph(g, element.ElePoint.X, element.ElePoint.Y, element.PointColor, element.DrawWidth, CDbl(element.EleTemperatureType))
                 Else
-                    g.DrawEllipse(New Pen(element.PointColor, element.DrawWidth), element.ElePoint.X - 2, element.ElePoint.Y - 2, 4, 4)
-                    g.FillEllipse(New SolidBrush(element.PointColor), element.ElePoint.X - 2, element.ElePoint.Y - 2, 4, 4)
+                    Using penPoint As New Pen(element.PointColor, element.DrawWidth)
+                        g.DrawEllipse(penPoint, element.ElePoint.X - 2, element.ElePoint.Y - 2, 4, 4)
+                    End Using
+                    Using brushPoint As New SolidBrush(element.PointColor)
+                        g.FillEllipse(brushPoint, element.ElePoint.X - 2, element.ElePoint.Y - 2, 4, 4)
+                    End Using
                 End If
                 ' The first element has no predecessor, so segments start at index 1 and join each
                 ' point to the one before it. A segment that fails to draw is skipped, so the rest
@@ -217,7 +222,9 @@ Public Class TrendChart
                 If i > 0 Then
                     If element.LineColor IsNot Nothing Then
                         Try
-                            g.DrawLine(New Pen(element.LineColor, element.DrawWidth), item.TrendChartElementList(i - 1).ElePoint, element.ElePoint)
+                            Using penLine As New Pen(element.LineColor, element.DrawWidth)
+                                g.DrawLine(penLine, item.TrendChartElementList(i - 1).ElePoint, element.ElePoint)
+                            End Using
                         Catch ex As Exception
                         End Try
                     End If
