@@ -109,9 +109,6 @@ Public Class USBMonitor
             End If
             If m_bEnabled Then
                 If Not Value Then
-                    If Not m_Internal.Handle = IntPtr.Zero Then
-                        m_Internal.ReleaseHandle()
-                    End If
                     m_bEnabled = False
                 End If
             End If
@@ -174,7 +171,12 @@ Public Class USBMonitor
         ' Repeated Dispose calls are harmless because of this flag.
         If Not m_bDisposed Then
             If Not m_Internal.Handle = IntPtr.Zero Then
-                m_Internal.ReleaseHandle()
+                Try
+                    m_Internal.DestroyHandle()
+                Catch ex As InvalidCastException
+                    ' Mono destroys only a control's window; there the window is released instead.
+                    m_Internal.ReleaseHandle()
+                End Try
                 m_Internal = Nothing
             End If
         End If
