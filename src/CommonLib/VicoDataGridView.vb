@@ -330,8 +330,10 @@ Public Class VicoDataGridView
         ' Subclasses the inner "Edit" child window of the combo box, located by window class name,
         ' so its messages pass through SubclassHWND.
         Dim SubLHandle As SubclassHWND = New SubclassHWND(CType(ctl, ExtendedComboBox))
-        Dim EditL As IntPtr = FindWindowEx(CType(ctl, CommonLib.DataGridViewDynamicComboxEditingControl).Handle, New IntPtr(0), "Edit", "")
-        SubLHandle.AssignHandle(EditL)
+        Dim EditL As IntPtr = FindWindowEx(CType(ctl, CommonLib.DataGridViewDynamicComboxEditingControl).Handle, New IntPtr(0), "Edit", Nothing)
+        If EditL <> IntPtr.Zero Then
+            SubLHandle.AssignHandle(EditL)
+        End If
 
         '设置数据源
         RemoveHandler CType(ctl, ComboBox).SelectedIndexChanged, AddressOf ComboBoxSelectedIndexChangedHandler
@@ -671,9 +673,13 @@ Public Class VicoDataGridView
         ' The fill stops one pixel short of the right edge, leaving that column for the grid line
         ' drawn next.
         rectBKAll = New Rectangle(e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 1, e.CellBounds.Height)
-        e.Graphics.FillRectangle(New SolidBrush(m_columnHeaderBackColor), rectBKAll)
+        Using bkBrush As New SolidBrush(m_columnHeaderBackColor)
+            e.Graphics.FillRectangle(bkBrush, rectBKAll)
+        End Using
 
-        e.Graphics.DrawLine(New Pen(Me.GridColor, 1), e.CellBounds.Right - 1, e.CellBounds.Y, e.CellBounds.Right - 1, e.CellBounds.Bottom)
+        Using gridPen As New Pen(Me.GridColor, 1)
+            e.Graphics.DrawLine(gridPen, e.CellBounds.Right - 1, e.CellBounds.Y, e.CellBounds.Right - 1, e.CellBounds.Bottom)
+        End Using
 
         If e.ColumnIndex >= 0 AndAlso Me.Columns(e.ColumnIndex).Visible Then
             Dim Brs As Brush = New SolidBrush(Me.m_columnHeaderForeColor)
@@ -695,6 +701,7 @@ Public Class VicoDataGridView
             rectColH.Width = rectColH.Width + m_nHeaderTextLeftMargin * -1 * 2
             e.Graphics.DrawString(Me.Columns(e.ColumnIndex).HeaderText, font, Brs, rectColH, sf)
             Brs.Dispose()
+            sf.Dispose()
         End If
         ' Marking every header cell handled suppresses default header painting. That includes sort
         ' glyphs and the top-left corner, which is only filled with the back color.
