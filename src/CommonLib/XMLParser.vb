@@ -392,15 +392,22 @@ Public Class XMLParser
             If 0 = xmlparentNode.ChildNodes.Count Then ' 用InnerText
                 xmlparentNode.InnerText = strData
             Else
-                If XmlNodeType.Text = xmlparentNode.ChildNodes(0).NodeType Then ' 本身是Text节点
-                    ' Only the first text node is replaced, and later text nodes in mixed content
+                Dim xmlOldText As XmlNode = Nothing
+                For Each xmlChild As XmlNode In xmlparentNode.ChildNodes
+                    If XmlNodeType.Text = xmlChild.NodeType OrElse XmlNodeType.CDATA = xmlChild.NodeType Then
+                        xmlOldText = xmlChild
+                        Exit For
+                    End If
+                Next
+                If xmlOldText IsNot Nothing Then ' 本身是Text节点
+                    ' Only the first text or CDATA node is replaced, and later text nodes in mixed content
                     ' keep their old text.
-                    xmlparentNode.ChildNodes(0).Value = strData
+                    xmlOldText.Value = strData
                 Else                                                            ' 创建一个Text节点
                     xmlText = m_XmlDoc.CreateTextNode(strData)
                     ' Keeps existing child elements and puts the text before them, e.g.
-                    ' <a><b/></a> becomes <a>x<b/></a>. Whitespace and CDATA children are not Text
-                    ' nodes, so they also take this branch.
+                    ' <a><b/></a> becomes <a>x<b/></a>. Only nodes without a direct text or CDATA
+                    ' child take this branch.
                     xmlparentNode.PrependChild(xmlText)
                 End If
             End If
