@@ -47,6 +47,9 @@ Public Class clsCompress
         If strFilename.ToLower.IndexOf(strPath.ToLower) = 0 Then   ' 将文件压缩到要压缩的目录中的情况
             Dim fi As New FileInfo(strFilename)
             s = Path.GetTempPath & fi.Name
+            If File.Exists(strFilename) Then
+                File.Delete(strFilename)
+            End If
         End If
         fz = New FastZip
         ' A blank or whitespace-only password means the zip is not encrypted.
@@ -219,7 +222,7 @@ Public Class clsCompress
             End If
             ' The archive is the source name plus ".z", in the same folder, e.g. "C:\a\b.txt"
             ' gives "C:\a\b.txt.z".
-            sTargetFilename = sSourceFilename & ".z"
+            sTargetFilename = strFile & ".z"
             If sPWD.Trim <> "" Then
                 ' rar switches: a adds, -o+ overwrites, -df deletes the source file once archived,
                 ' and -- ends the switches so names starting with "-" are read as file names.
@@ -233,7 +236,9 @@ Public Class clsCompress
             oStartInfo.WindowStyle = ProcessWindowStyle.Hidden
             oStartInfo.Arguments = sParameters
             ' Blocks until rar exits, with no time limit.
-            System.Diagnostics.Process.Start(oStartInfo).WaitForExit()
+            Using oRar As System.Diagnostics.Process = System.Diagnostics.Process.Start(oStartInfo)
+                oRar.WaitForExit()
+            End Using
             ' Success is judged only by the archive file existing, not by rar's exit code.
             If Not File.Exists(sTargetFilename) Then
                 Return False
@@ -283,9 +288,13 @@ Public Class clsCompress
             End If
             oStartInfo.WindowStyle = ProcessWindowStyle.Hidden
             oStartInfo.Arguments = sparameters
-            System.Diagnostics.Process.Start(oStartInfo).WaitForExit()
-            ' True whenever rar was started and exited, whatever it reported.
-            Return True
+            Dim bOk As Boolean
+            Using oRar As System.Diagnostics.Process = System.Diagnostics.Process.Start(oStartInfo)
+                oRar.WaitForExit()
+                bOk = (oRar.ExitCode = 0)
+            End Using
+            ' True only when rar exited with code 0.
+            Return bOk
         Catch ex As Exception
             Return False
         End Try
