@@ -250,7 +250,7 @@ Public Class clsInitSpread
         Dim j As Integer
         For Each i In sindexs
             For j = 0 To pSheet.ColumnCount - 1
-                If CType(pSheet.Cells(i, j).Note, String).Trim.ToLower = sFeild.Trim.ToLower Then
+                If Not IsNothing(pSheet.Cells(i, j).Note) AndAlso CType(pSheet.Cells(i, j).Note, String).Trim.ToLower = sFeild.Trim.ToLower Then
                     Return pSheet.Cells(i, j)
                 End If
             Next
@@ -534,6 +534,8 @@ Public Class clsInitSpread
                             ' The search ends once it comes back to the starting row. With only
                             ' one listed row, sNextRow already equals sRow, so this loop does not
                             ' run and nothing is moved here.
+                            Dim nStartIndex As Integer = m_EditableInfo(nSheetIndex).SheetCurrentEditableCellIndex
+                            Dim bSearched As Boolean = (sNextRow <> sRow)
                             Do Until sNextRow = sRow
                                 If Array.IndexOf(m_GridOrderEditRows(m_fpGrid.ActiveSheetIndex).Rows, sNextRow) > -1 Then
                                     Dim i As Integer
@@ -572,6 +574,10 @@ Public Class clsInitSpread
                                     End With
                                 End If
                             Loop
+                            If bSearched AndAlso sNextRow = sRow Then
+                                m_EditableInfo(nSheetIndex).SheetCurrentEditableCellIndex = nStartIndex
+                                m_fpGrid.ActiveSheet.SetActiveCell(sRow, sCol, True)
+                            End If
                         End If
                     End If
                 End If
@@ -579,7 +585,7 @@ Public Class clsInitSpread
                 If m_bOnlyEditableCellCanFocus Then
                     If Not IsNothing(m_EditableInfo(m_fpGrid.ActiveSheetIndex)) Then
                         Dim nSheetIndex As Integer = m_fpGrid.ActiveSheetIndex
-                        If Not IsNothing(m_EditableInfo(nSheetIndex).Cells) Then
+                        If Not IsNothing(m_EditableInfo(nSheetIndex).Cells) AndAlso Not IsNothing(m_GridOrderEditRows) Then
                             Dim sRow, sNextRow, sNextCol, idx As Integer
                             sRow = m_EditableInfo(nSheetIndex).Cells(m_EditableInfo(nSheetIndex).SheetCurrentEditableCellIndex).row
                             sNextCol = m_EditableInfo(nSheetIndex).Cells(m_EditableInfo(nSheetIndex).SheetCurrentEditableCellIndex).col
