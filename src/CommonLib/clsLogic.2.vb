@@ -84,11 +84,13 @@ Partial Public Class clsLogic
                     dsBase = .GetDataSet(strSelectSbc2, strATABLEJBNAME)
                 Case Else
                     clsLog.WriteLog("错误的参数，基表类型不正确。")
+                    OleDA.Dispose()
                     Return Nothing
             End Select
 
             If .ErroMessage.Trim <> "" Then
                 clsLog.WriteLog(OleDA)
+                OleDA.Dispose()
                 Return Nothing
             End If
         End With
@@ -236,11 +238,13 @@ Partial Public Class clsLogic
                     arrTableJBName = strTableJBName
                 Case Else
                     clsLog.WriteLog("错误的参数，基表类型不正确。")
+                    OleDA.Dispose()
                     Return Nothing
             End Select
             dsBase = .GetDataSet(arr, arrTableJBName)
             If .ErroMessage.Trim <> "" Then
                 clsLog.WriteLog(OleDA)
+                OleDA.Dispose()
                 Return Nothing
             End If
 
@@ -248,6 +252,7 @@ Partial Public Class clsLogic
             obj = .GetOnlyOneValue("select BNCFDZD from T_XTSZ")
             If IsNothing(obj) OrElse IsDBNull(obj) Then
                 clsLog.WriteLog(OleDA)
+                OleDA.Dispose()
                 Return Nothing
             End If
             alNoSumField = New ArrayList
@@ -345,7 +350,7 @@ Partial Public Class clsLogic
                             sXXLBDMIN = ""
                             For ii = 0 To arrXXLBDM.Length - 1
                                 If arrXXLBDM(ii).Trim <> "" Then
-                                    sXXLBDMIN &= ",'" & arrXXLBDM(ii).Trim.PadRight(2, " ") & "'"
+                                    sXXLBDMIN &= ",'" & arrXXLBDM(ii).Trim.PadRight(4, " ") & "'"
                                 End If
                             Next
                             If sXXLBDMIN.Trim <> "" AndAlso sXXLBDMIN.StartsWith(",") Then
@@ -435,6 +440,7 @@ Partial Public Class clsLogic
 
             If .ErroMessage.Trim <> "" Then
                 clsLog.WriteLog(OleDA)
+                OleDA.Dispose()
                 Return Nothing
             End If
         End With
