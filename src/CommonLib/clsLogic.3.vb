@@ -52,12 +52,14 @@ Partial Public Class clsLogic
                                             "select * from " & sTables(1) & " where 1 <> 1 order by PSJLX"}
             Case Else
                 clsLog.WriteLog("错误的参数，基表类型不正确。")
+                myOleDataAcc.Dispose()
                 Return Nothing
         End Select
 
         ds = myOleDataAcc.GetDataSet(sStrSQLs, sTables)
         If myOleDataAcc.ErroMessage.Trim <> "" Then
             clsLog.WriteLog(myOleDataAcc)
+            myOleDataAcc.Dispose()
             Return Nothing
         End If
 
@@ -67,6 +69,7 @@ Partial Public Class clsLogic
         Dim objValue As Object = myOleDataAcc.GetOnlyOneValue("select BNCFDZD from T_XTSZ")
         If IsNothing(objValue) OrElse IsDBNull(objValue) Then
             clsLog.WriteLog(myOleDataAcc)
+            myOleDataAcc.Dispose()
             Return Nothing
         End If
 
@@ -146,7 +149,7 @@ Partial Public Class clsLogic
                         Dim j As Integer
                         For j = 0 To strLSGX.Length - 1
                             If strLSGX(j).Trim <> "" Then
-                                sLSGXNames &= ",'" & strLSGX(j).Trim.PadRight(2, " ").Replace("'", "''") & "'"
+                                sLSGXNames &= ",'" & strLSGX(j).Trim.PadRight(4, " ").Replace("'", "''") & "'"
                             End If
                         Next
                         If sLSGXNames.Trim <> "" AndAlso sLSGXNames.StartsWith(",") Then
@@ -253,6 +256,7 @@ Partial Public Class clsLogic
 
         If myOleDataAcc.ErroMessage.Trim <> "" Then
             clsLog.WriteLog(myOleDataAcc)
+            myOleDataAcc.Dispose()
             Return Nothing
         End If
 
