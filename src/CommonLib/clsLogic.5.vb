@@ -202,8 +202,8 @@ Partial Public Class clsLogic
                 If sFileName.Trim.Length > 0 Then
                     ' Reached only when sFileName does not already exist, so File.Copy does not
                     ' hit an existing target.
-                    System.IO.File.Copy(sPath, sFileName)
-                    sPath1 = sPath
+                    System.IO.File.Copy(sFilePath, sFileName)
+                    sPath1 = sFilePath
                 End If
 
             Catch ex3 As Exception
