@@ -190,10 +190,10 @@ Partial Public Class clsLogic
                     sTempFile = sSavePath
                 Else
                     If sFileName.Trim().Length > 0 Then
-                        File.Copy(sPath, sFileName)
+                        File.Copy(sSavePath, sFileName)
                         ' Without an existing target, the export is copied to sFileName and then
                         ' deleted.
-                        sTempFile = sPath
+                        sTempFile = sSavePath
                     End If
                 End If
             Catch ex3 As Exception
