@@ -190,14 +190,14 @@ Partial Public Class clsLogic
                         End If
 
                         ''重新定义分页
-                        If fpGrid.ActiveSheet.Cells(0, 0).Note.Trim.IndexOf("@@") = 0 Then
-                            Dim sColumnName As String = fpGrid.ActiveSheet.Cells(0, 0).Note.Trim.Substring(2)
+                        If fpGrid.Sheets(intIndex).Cells(0, 0).Note IsNot Nothing AndAlso fpGrid.Sheets(intIndex).Cells(0, 0).Note.Trim.IndexOf("@@") = 0 Then
+                            Dim sColumnName As String = fpGrid.Sheets(intIndex).Cells(0, 0).Note.Trim.Substring(2)
                             If sColumnName.Trim.Length > 0 Then
                                 Dim strs() As String = sColumnName.Split(",")
                                 ExcelSheet.ResetAllPageBreaks()
                                 Dim PageBreakCout As Integer = 2
-                                For P As Integer = 0 To fpGrid.ActiveSheet.ColumnCount - 1
-                                    If fpGrid.ActiveSheet.Cells(Integer.Parse(strs(1)), P).Text.Trim = strs(PageBreakCout).Trim Then
+                                For P As Integer = 0 To fpGrid.Sheets(intIndex).ColumnCount - 1
+                                    If fpGrid.Sheets(intIndex).Cells(Integer.Parse(strs(1)), P).Text.Trim = strs(PageBreakCout).Trim Then
                                         ' Excel columns start at 1, so Cells(1, P + 1) starts the
                                         ' new page at grid column P.
                                         ExcelSheet.VPageBreaks.Add(ExcelSheet.Cells(1, P + 1))
@@ -297,7 +297,7 @@ Partial Public Class clsLogic
                 ' This runs on success and failure alike, so the workbook is always closed and
                 ' Excel is released. DisplayAlerts is turned off so Quit does not prompt.
                 If Not ExcelBook Is Nothing Then
-                    ExcelBook.Close()
+                    ExcelBook.Close(False)
                     ExcelBook = Nothing
                 End If
                 If Not ExcelRange Is Nothing Then
