@@ -150,11 +150,13 @@ Partial Public Class clsLogic
                     ds = .GetDataSet(sSqls, ssourceTables)
                 Case Else
                     clsLog.WriteLog("错误的参数，基表类型不正确。")
+                    dtAccess.Dispose()
                     Return Nothing
             End Select
 
             If (dtAccess.ErroMessage.Trim() <> "") Then
                 clsLog.WriteLog(dtAccess)
+                dtAccess.Dispose()
                 Return Nothing
             End If
 
@@ -244,11 +246,13 @@ Partial Public Class clsLogic
                     ds = .GetDataSet(sSqls, ssourceTables)
                 Case Else
                     clsLog.WriteLog("错误的参数，基表类型不正确。")
+                    dtAccess.Dispose()
                     Return Nothing
             End Select
 
             If (dtAccess.ErroMessage.Trim() <> "") Then
                 clsLog.WriteLog(dtAccess)
+                dtAccess.Dispose()
                 Return Nothing
             End If
 
@@ -357,11 +361,13 @@ Partial Public Class clsLogic
                     ds = .GetDataSet(sSqls, ssourceTables)
                 Case Else
                     clsLog.WriteLog("错误的参数，基表类型不正确。")
+                    dtAccess.Dispose()
                     Return Nothing
             End Select
 
             If (dtAccess.ErroMessage.Trim() <> "") Then
                 clsLog.WriteLog(dtAccess)
+                dtAccess.Dispose()
                 Return Nothing
             End If
 
