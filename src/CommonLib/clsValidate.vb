@@ -38,7 +38,7 @@ Public Class clsValidate
     End Function
     Public Shared Function MaxLengthValidate(ByVal str As String, ByVal nMaxLength As Integer, ByVal bIsUnicode As Boolean) As Boolean
         Dim bIsMax As Boolean = True
-        If IsDBNull(str) = False Then
+        If str IsNot Nothing AndAlso IsDBNull(str) = False Then
             Dim s As String = str
             ' This overload only checks and never changes anything.
             If s.Trim <> "" Then
@@ -107,9 +107,13 @@ Public Class clsValidate
                     Else
                         If System.Text.Encoding.Default.GetBytes(s.Trim).Length > nMaxLength Then
                             If bUpdate = True Then
-                                ' Byte mode cuts the first nMaxLength bytes of the default
-                                ' encoding and decodes them back.
-                                dr(col) = System.Text.Encoding.Default.GetString(System.Text.Encoding.Default.GetBytes(s.Trim), 0, nMaxLength)
+                                ' Byte mode drops whole characters from the end until the text
+                                ' fits in nMaxLength bytes of the default encoding.
+                                Dim t As String = s.Trim
+                                Do While System.Text.Encoding.Default.GetByteCount(t) > nMaxLength
+                                    t = t.Substring(0, t.Length - 1)
+                                Loop
+                                dr(col) = t
                             End If
                         Else
                             dr(col) = s.Trim
