@@ -142,9 +142,9 @@ Public Class DictionaryForm
         ' entry from the previous lookup (or an empty one) is returned.
         Dim index As Integer = m_nCurrentPage * 8 + Me.lst_Items.SelectedIndex
         If -1 <> index Then
-            m_stFoundDictInfo.strInputCode = Me.m_dtblFiltedDict.Rows(index)("InputCode")
-            m_stFoundDictInfo.strItemName = Me.m_dtblFiltedDict.Rows(index)("ItemName")
-            m_stFoundDictInfo.strItemCode = Me.m_dtblFiltedDict.Rows(index)("ItemCode")
+            m_stFoundDictInfo.strInputCode = Convert.ToString(Me.m_dtblFiltedDict.Rows(index)("InputCode"))
+            m_stFoundDictInfo.strItemName = Convert.ToString(Me.m_dtblFiltedDict.Rows(index)("ItemName"))
+            m_stFoundDictInfo.strItemCode = Convert.ToString(Me.m_dtblFiltedDict.Rows(index)("ItemCode"))
         End If
         Return m_stFoundDictInfo
     End Function
@@ -289,12 +289,15 @@ Public Class DictionaryForm
 
     ''' <summary>
     ''' The length is counted in bytes of the system default encoding. A 50-byte text with a limit
-    ''' of 43 keeps its first 41 bytes plus an ellipsis.
+    ''' of 43 keeps the whole characters of its first 41 bytes plus an ellipsis.
     ''' </summary>
     Private Function SetShowedText(ByVal strShowText As String, ByVal nMaxLength As Integer) As String
         Dim strbytes() As Byte = System.Text.Encoding.Default.GetBytes(strShowText)
         If strbytes.Length > nMaxLength Then
-            strShowText = System.Text.Encoding.Default.GetString(strbytes, 0, nMaxLength - 2) + "…"
+            Do While System.Text.Encoding.Default.GetByteCount(strShowText) > nMaxLength - 2
+                strShowText = strShowText.Substring(0, strShowText.Length - 1)
+            Loop
+            strShowText = strShowText + "…"
         End If
         Return strShowText
     End Function
