@@ -1410,7 +1410,11 @@ Public Class PrintTable
                             ev.Graphics.DrawString(strL, content.ftFont, content.sbBrush, ptPrint)
                             ' A checked option gets a 22 pt check mark drawn 10 units up and left
                             ' of where its text starts.
-                            If clsList.strCheckedList.Contains(strL) Then ev.Graphics.DrawString("√", New Font("宋体", 22), content.sbBrush, New PointF(ptPrint.X - 10, ptPrint.Y - 10))
+                            If clsList.strCheckedList.Contains(strL) Then
+                                Using ftCheck As New Font("宋体", 22)
+                                    ev.Graphics.DrawString("√", ftCheck, content.sbBrush, New PointF(ptPrint.X - 10, ptPrint.Y - 10))
+                                End Using
+                            End If
                             ' Options are spaced 8 units apart, and that 8 is taken back before
                             ' the text after "}".
                             ptPrint.X += ev.Graphics.MeasureString(strL, content.ftFont).Width + 8
@@ -1691,6 +1695,7 @@ Public Class PrintTable
                         ' the last size tried is used and the text runs past the column.
                         For font_size As Single = m_ftFont.Size To 1 Step -0.05
                             '设置输出的文本最大能够完全显示
+                            frOutput.Dispose()
                             frOutput = New Font(m_ftFont.FontFamily, font_size)
                             If m_gGraphics.MeasureString(strPrint, frOutput).Width <= m_szPrintSize.Width * m_clsListColumnStyle(i).sWidth Then Exit For
                         Next
