@@ -541,10 +541,7 @@ Public Class ComboDictionaryForm
         ' the ellipsis, for example 50 bytes becomes at most 41 bytes plus "…".
         Dim arrShowedTextBytes As Byte() = System.Text.Encoding.Default.GetBytes(strShowText)
         If arrShowedTextBytes.Length > nMaxLength Then
-            Do While System.Text.Encoding.Default.GetByteCount(strShowText) > nMaxLength - 2
-                strShowText = strShowText.Substring(0, strShowText.Length - 1)
-            Loop
-            strShowText = strShowText + "…"
+            strShowText = GlobalFunc.SubByteString(strShowText, nMaxLength - 2) + "…"
         End If
         Return strShowText
     End Function

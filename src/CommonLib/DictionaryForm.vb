@@ -294,10 +294,7 @@ Public Class DictionaryForm
     Private Function SetShowedText(ByVal strShowText As String, ByVal nMaxLength As Integer) As String
         Dim strbytes() As Byte = System.Text.Encoding.Default.GetBytes(strShowText)
         If strbytes.Length > nMaxLength Then
-            Do While System.Text.Encoding.Default.GetByteCount(strShowText) > nMaxLength - 2
-                strShowText = strShowText.Substring(0, strShowText.Length - 1)
-            Loop
-            strShowText = strShowText + "…"
+            strShowText = GlobalFunc.SubByteString(strShowText, nMaxLength - 2) + "…"
         End If
         Return strShowText
     End Function

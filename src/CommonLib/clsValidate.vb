@@ -107,13 +107,9 @@ Public Class clsValidate
                     Else
                         If System.Text.Encoding.Default.GetBytes(s.Trim).Length > nMaxLength Then
                             If bUpdate = True Then
-                                ' Byte mode drops whole characters from the end until the text
-                                ' fits in nMaxLength bytes of the default encoding.
-                                Dim t As String = s.Trim
-                                Do While System.Text.Encoding.Default.GetByteCount(t) > nMaxLength
-                                    t = t.Substring(0, t.Length - 1)
-                                Loop
-                                dr(col) = t
+                                ' Byte mode keeps the whole characters that fit in nMaxLength
+                                ' bytes of the default encoding.
+                                dr(col) = GlobalFunc.SubByteString(s.Trim, nMaxLength)
                             End If
                         Else
                             dr(col) = s.Trim
