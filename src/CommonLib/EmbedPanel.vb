@@ -63,13 +63,7 @@ Public Class EmbedPanel
     ''' </summary>
     Public Sub SetEmbedProcess(ByVal exeName As String, Optional ByVal args As String = Nothing, Optional ByVal nWaitingMSecond As Integer = 0)
         Try
-            If m_process IsNot Nothing Then
-                If Not m_process.HasExited Then
-                    m_process.Kill()
-                End If
-                m_process.Dispose()
-                m_process = Nothing
-            End If
+            EndProcess()
             m_process = New Process()
             m_process.StartInfo.FileName = exeName
             m_process.StartInfo.Arguments = args
@@ -114,11 +108,16 @@ Public Class EmbedPanel
 
     Private Sub EmbedPanel_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ' The started program is ended with the panel so it does not keep running on its own.
+        EndProcess()
+    End Sub
+
+    Private Sub EndProcess()
         If Not m_process Is Nothing Then
             If Not m_process.HasExited Then
                 m_process.Kill()
             End If
             m_process.Dispose()
+            m_process = Nothing
         End If
     End Sub
 
