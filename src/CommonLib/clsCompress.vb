@@ -288,13 +288,11 @@ Public Class clsCompress
             End If
             oStartInfo.WindowStyle = ProcessWindowStyle.Hidden
             oStartInfo.Arguments = sparameters
-            Dim bOk As Boolean
             Using oRar As System.Diagnostics.Process = System.Diagnostics.Process.Start(oStartInfo)
                 oRar.WaitForExit()
-                bOk = (oRar.ExitCode = 0)
+                ' True only when rar exited with code 0.
+                Return oRar.ExitCode = 0
             End Using
-            ' True only when rar exited with code 0.
-            Return bOk
         Catch ex As Exception
             Return False
         End Try
