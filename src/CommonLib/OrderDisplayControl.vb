@@ -344,11 +344,7 @@ Public Class OrderDisplayControl
             m_clsListTimeLineRender(i).Draw(g)
         Next
         g.Dispose()
-        Dim oldImage As Image = Me.Image
-        Me.Image = bitmap
-        If oldImage IsNot Nothing Then
-            oldImage.Dispose()
-        End If
+        ShowImage(bitmap)
     End Sub
 
     ''' <summary>
@@ -922,6 +918,13 @@ Public Class OrderDisplayControl
         Dim g As Graphics = Graphics.FromImage(bitmap)
         g.Clear(Me.BackColor)
         g.Dispose()
+        ShowImage(bitmap)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the new bitmap and frees the one shown before.
+    ''' </summary>
+    Private Sub ShowImage(ByVal bitmap As Bitmap)
         Dim oldImage As Image = Me.Image
         Me.Image = bitmap
         If oldImage IsNot Nothing Then
