@@ -1,6 +1,8 @@
 using System;
+using System.Collections;
 using System.IO;
 using System.Windows.Forms;
+using System.Runtime.Serialization;
 using System.Runtime.Serialization.Formatters;
 using System.Runtime.Serialization.Formatters.Binary;
 
@@ -215,6 +217,7 @@ namespace EVTARIX.CommonLib
 			BinaryFormatter binaryFormatter		= new BinaryFormatter();
 			binaryFormatter.AssemblyFormat		= FormatterAssemblyStyle.Simple;
 			binaryFormatter.FilterLevel			= TypeFilterLevel.Full;
+			binaryFormatter.Binder				= new ProjectBinder();
 
 			try
 				{
@@ -240,6 +243,28 @@ namespace EVTARIX.CommonLib
 		#endregion
 
 		#region // types
+
+		// A project file may name only the program's own types and plain values; any other type
+		// in the file is refused before it is made.
+		private sealed class ProjectBinder : SerializationBinder
+			{
+			public override Type BindToType (string assemblyName, string typeName)
+				{
+				Type type = Type.GetType(typeName + ", " + assemblyName) ?? Type.GetType(typeName + ", " + new System.Reflection.AssemblyName(assemblyName).Name);
+				if (type == null || !IsAllowed(type))
+					throw new SerializationException("Type not allowed in a project file: " + typeName);
+				return type;
+				}
+
+			private static bool IsAllowed (Type type)
+				{
+				if (type.IsArray)
+					return IsAllowed(type.GetElementType());
+				if (type.Assembly != typeof(object).Assembly && !type.Assembly.GlobalAssemblyCache)
+					return true;
+				return type.IsPrimitive || type.IsEnum || type == typeof(string) || type == typeof(decimal) || type == typeof(DateTime) || type == typeof(ArrayList);
+				}
+			}
 
 		public enum PROJECT_TYPE : int
 			{
