@@ -475,7 +475,7 @@ namespace CommonLib
                 string paramName = ParameterPrefix + "UpdateValue" + index;
                 sqlValues = sqlValues + field.FiledName + "=" + paramName + ",";
                 SqlParameter para = new SqlParameter(paramName, SqlDbType.VarChar);
-                para.Value = field.FiledValue + "";
+                para.Value = (object)field.FiledValue ?? DBNull.Value;
                 setParameters.Add(para);
                 index++;
             }
@@ -551,7 +551,7 @@ namespace CommonLib
             {
                 SqlParameter para = new SqlParameter(string.Format("{0}{1}", ParameterPrefix, field.FiledName), DbTypeConverter.ConvertToSql(field.DataType));
                 para.IsNullable = true;
-                para.Value = field.FiledValue;
+                para.Value = (object)field.FiledValue ?? DBNull.Value;
                 alist.Add(para);
             }
             return (SqlParameter[])alist.ToArray(typeof(SqlParameter));
