@@ -49,6 +49,10 @@ Public Class PrintRuleTests
         Dim doc As New TablePrint("行")
         doc.strXMLPath = Template("装订", 1, strMargins:="<Margins Left=""1"" Right=""3"" Top=""1"" Bottom=""1""/>")
         Dim xLeftBound As Single = doc.StartX()
+        ' A template that begins with an XML declaration is read the same.
+        Dim declared As New TablePrint("行") With {.strXMLPath = Path.Combine(TempDir(), "declared.xml")}
+        File.WriteAllText(declared.strXMLPath, "<?xml version=""1.0"" encoding=""utf-8""?>" & File.ReadAllText(doc.strXMLPath))
+        Assert.Equal(xLeftBound, declared.StartX())
         doc.eStartPageBindLine = PrintType.Enum_BindLine.Right
         Dim xRightBound As Single = doc.StartX()
         ' Binding on the right swaps the template's left (1 cm) and right (3 cm) margins.

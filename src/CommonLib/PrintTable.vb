@@ -484,9 +484,8 @@ Public Class PrintTable
             Throw New PrintException("读取样式文件出错，请确认样式文件的路径是否正确！")
         End Try
 
-        ' FirstChild is taken as the root. A template starting with an XML declaration or a
-        ' comment yields that node, which has no children, so no settings are read.
-        Dim RootNode As XmlNode = XmlDoc.FirstChild
+        ' The root element, also when an XML declaration or a comment comes before it.
+        Dim RootNode As XmlNode = XmlDoc.DocumentElement
         Dim nodes As XmlNodeList = RootNode.ChildNodes
 
         ' Title, PageNumber and StaticContent entries are rebuilt in document order on every read,
