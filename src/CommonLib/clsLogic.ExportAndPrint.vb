@@ -65,7 +65,7 @@ Partial Public Class clsLogic
 
     ''' <summary>
     ''' Fills fpGrid with cell values from an .xls file, read through a separate spread. A path that
-    ''' does not exist returns False.
+    ''' does not exist, or a file the spread cannot open, returns False and leaves the grid as it was.
     ''' </summary>
     Public Function OpenExcel(ByVal fpGrid As FarPoint.Win.Spread.FpSpread, Optional ByVal sPath As String = "") As Boolean
         Dim ret As Boolean = False
@@ -94,6 +94,8 @@ Partial Public Class clsLogic
 
                 If Not (fp.OpenExcel(sPath)) Then
                     ret = False
+                    fp.Dispose()
+                    Return ret
                 End If
 
                 With fpGrid
