@@ -85,7 +85,11 @@ Public Class PrintTests
     Public Sub PrintLabTestReportPrintsItsRows()
         Dim doc As New PrintLabTestReport With {.strReportTitle = "血常规"}
         Row(doc.dtDataSource)
-        AssertPrinted(doc, "检验报告", "C17")
+        Dim strText As String = PrintedText(doc, "检验报告")
+        Assert.Contains("C17", strText)
+        ' The footer shows the report time (column 14) and the tester (column 15).
+        Assert.Contains("C14", strText)
+        Assert.Contains("C15", strText)
 
     End Sub
 

@@ -265,13 +265,13 @@ Public Class PrintLabTestReport
                 '重新确立打印坐标
                 ptCurrent.Y = ptCurrent.Y + (Me.ftFont.Height / 2)
 
-                ' The footer sits half a font height below the third line. Both dates come from
-                ' column 7, the same value shown as the submission time in the header.
+                ' The footer sits half a font height below the third line. The apply time is column 7,
+                ' the same value shown as the submission time in the header.
                 ev.Graphics.DrawString(String.Format("送检医生：{0}", Me.m_dtDataSource.Rows(Me.nRecordIndex).Item(12)), font, Brushes.Black, New PointF(ptCurrent.X, ptCurrent.Y))
                 ev.Graphics.DrawString(String.Format("申请时间：{0}", Me.m_dtDataSource.Rows(Me.nRecordIndex).Item(7)), font, Brushes.Black, New PointF(ptCurrent.X + 100, ptCurrent.Y))
-                ev.Graphics.DrawString(String.Format("报告日期：{0}", Me.m_dtDataSource.Rows(Me.nRecordIndex).Item(7)), font, Brushes.Black, New PointF(ptCurrent.X + 280, ptCurrent.Y))
+                ev.Graphics.DrawString(String.Format("报告日期：{0}", Me.m_dtDataSource.Rows(Me.nRecordIndex).Item(14)), font, Brushes.Black, New PointF(ptCurrent.X + 280, ptCurrent.Y))
 
-                ev.Graphics.DrawString(String.Format("送检员：{0}", Me.m_dtDataSource.Rows(Me.nRecordIndex).Item(3)), font, Brushes.Black, New PointF(ptCurrent.X + 460, ptCurrent.Y))
+                ev.Graphics.DrawString(String.Format("送检员：{0}", Me.m_dtDataSource.Rows(Me.nRecordIndex).Item(15)), font, Brushes.Black, New PointF(ptCurrent.X + 460, ptCurrent.Y))
                 ev.Graphics.DrawString(String.Format("复核员：{0}", Me.m_dtDataSource.Rows(Me.nRecordIndex).Item(16)), font, Brushes.Black, New PointF(ptCurrent.X + 560, ptCurrent.Y))
 
             End If
