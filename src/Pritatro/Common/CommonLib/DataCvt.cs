@@ -341,11 +341,11 @@ namespace Pritatro.Common.CommonLib
                 double frequency = Convert.ToDouble(cpValue, CultureInfo.InvariantCulture);
                 if (kiloHertz)
                 {
-                    frequency /= 200;
+                    frequency /= 200000;
                 }
                 else
                 {
-                    frequency /= 200000;
+                    frequency /= 200;
                 }
 
                 returnValue = frequency;
