@@ -195,7 +195,7 @@ namespace Pritatro.Common.CommonLib
                     return (byte)0;
                 }
 
-                return byteArray[byteArray.Length - 1];
+                return byteArray[BitConverter.IsLittleEndian ? 0 : byteArray.Length - 1];
             }
             else if (legacyType == typeof(sbyte))
             {
@@ -204,36 +204,36 @@ namespace Pritatro.Common.CommonLib
                     return (sbyte)0;
                 }
 
-                return (sbyte)byteArray[byteArray.Length - 1];
+                return (sbyte)byteArray[BitConverter.IsLittleEndian ? 0 : byteArray.Length - 1];
             }
             else if (legacyType == typeof(short))
             {
-                int pos = byteArray.Length <= 2 ? 0 : (byteArray.Length - 2);
+                int pos = BitConverter.IsLittleEndian || byteArray.Length <= 2 ? 0 : (byteArray.Length - 2);
                 return BitConverter.ToInt16(byteArray, pos);
             }
             else if (legacyType == typeof(ushort))
             {
-                int pos = byteArray.Length <= 2 ? 0 : (byteArray.Length - 2);
+                int pos = BitConverter.IsLittleEndian || byteArray.Length <= 2 ? 0 : (byteArray.Length - 2);
                 return BitConverter.ToUInt16(byteArray, pos);
             }
             else if (legacyType == typeof(int))
             {
-                int pos = byteArray.Length <= 4 ? 0 : (byteArray.Length - 4);
+                int pos = BitConverter.IsLittleEndian || byteArray.Length <= 4 ? 0 : (byteArray.Length - 4);
                 return BitConverter.ToInt32(byteArray, pos);
             }
             else if (legacyType == typeof(uint))
             {
-                int pos = byteArray.Length <= 4 ? 0 : (byteArray.Length - 4);
+                int pos = BitConverter.IsLittleEndian || byteArray.Length <= 4 ? 0 : (byteArray.Length - 4);
                 return BitConverter.ToUInt32(byteArray, pos);
             }
             else if (legacyType == typeof(long))
             {
-                int pos = byteArray.Length <= 8 ? 0 : (byteArray.Length - 8);
+                int pos = BitConverter.IsLittleEndian || byteArray.Length <= 8 ? 0 : (byteArray.Length - 8);
                 return BitConverter.ToInt64(byteArray, pos);
             }
             else if (legacyType == typeof(ulong))
             {
-                int pos = byteArray.Length <= 8 ? 0 : (byteArray.Length - 8);
+                int pos = BitConverter.IsLittleEndian || byteArray.Length <= 8 ? 0 : (byteArray.Length - 8);
                 return BitConverter.ToUInt64(byteArray, pos);
             }
             else
