@@ -173,6 +173,10 @@ Public Class ControlTests
             Assert.Equal(Color.Silver.ToArgb(), bmp.GetPixel(75, 0).ToArgb())
             Assert.NotEqual(Color.Silver.ToArgb(), bmp.GetPixel(20, 0).ToArgb())
         End Using
+        ' A paint before ColNum is set draws nothing and does not fail.
+        Using bmp As New Bitmap(90, 17), g = Graphics.FromImage(bmp)
+            Invoke(New TimeView, "PictureBox1_Paint", Nothing, New PaintEventArgs(g, New Rectangle(0, 0, 90, 17)))
+        End Using
     End Sub
 
     <Fact>

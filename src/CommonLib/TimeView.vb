@@ -48,9 +48,10 @@ Public Class TimeView
         Dim nColumnWidth As Integer
         Dim i As Integer
 
-        ' ColNum must be above zero before the first paint. A width of 90 with ColNum 6 gives 15
-        ' px columns. CInt rounds, so 90 / 7 = 12.86 becomes 13, and the seventh line lands at 91,
+        ' Nothing is drawn until ColNum is above zero. A width of 90 with ColNum 6 gives 15 px
+        ' columns. CInt rounds, so 90 / 7 = 12.86 becomes 13, and the seventh line lands at 91,
         ' past the edge.
+        If ColNum <= 0 Then Exit Sub
         nWidth = PicTimeView.Size.Width
         ' 算出列宽
         nColumnWidth = CInt(nWidth / ColNum)
