@@ -44,8 +44,9 @@ namespace CommonLib
         [DllImport("lib/DelphiDll.dll", EntryPoint = "FreeDll")]
         public extern static int FreeDll(StringBuilder libKey);
 
+        // Returns a pointer to the text, read with Marshal.PtrToStringAnsi: a StringBuilder can't be marshalled as a return value.
         [DllImport("lib/DelphiDll.dll", CharSet = CharSet.Ansi, CallingConvention = CallingConvention.StdCall)]
-        public extern static StringBuilder DownloadAttach(StringBuilder dfile, int hwnd);
+        public extern static IntPtr DownloadAttach(StringBuilder dfile, int hwnd);
 
         [DllImport("User32.dll ")]
         private extern static IntPtr FindWindow(string lpClassName, string lpWindowName);
