@@ -95,6 +95,9 @@ Public Class UtilityTests
             mon.Enabled = False
             Invoke(win, "WndProc", Message.Create(IntPtr.Zero, &H219, IntPtr.Zero, IntPtr.Zero))
             Assert.Equal({"7:True", "7:False", "-:False"}, events.ToArray())
+            ' Enabled again, the monitor keeps its own server window and does not take over the form's.
+            mon.Enabled = True
+            Assert.NotEqual(f.Handle, CType(win, NativeWindow).Handle)
         End Using
         Assert.Throws(Of USBMonitorException)(Function() New USBMonitor(IntPtr.Zero))
     End Sub
