@@ -86,6 +86,7 @@ Public Class PrintTests
         Dim doc As New PrintLabTestReport With {.strReportTitle = "血常规"}
         Row(doc.dtDataSource)
         Dim strText As String = PrintedText(doc, "检验报告")
+        Assert.Contains("检验报告", strText)
         Assert.Contains("C17", strText)
         ' The footer shows the report time (column 14) and the tester (column 15).
         Assert.Contains("C14", strText)
